@@ -112,6 +112,8 @@ Public Interface IPlumCefClient
     Function OnRenderProcessMessageReceived(browser As E.CefBrowser,
      [sourceProcess] As E.CefProcessId,
      [message] As E.CefProcessMessage) As Boolean
+
+    Event OnDomContentLoaded As OnDomContentLoadedEventHandler
 End Interface
 
 Public Interface IRenderProcessHandler

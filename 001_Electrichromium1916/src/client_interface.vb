@@ -63,6 +63,12 @@ Public Interface IBroserProcessHandler
     ''' <param name="extraInfo"></param>
     ''' <remarks></remarks>
     Sub OnRenderProcessThreadCreated(ByVal extraInfo As CefListValue)
+
+    ''' <summary>
+    ''' Raised before the runtime starts and before a browser is created, so the host can set them.
+    ''' </summary>
+    Event GetRuntimeSettings As GetRuntimeSettingsEventHandler
+    Event GetBrowserSettings As GetBrowserSettingsEventHandler
 End Interface
 ''' <summary>
 ''' argsOut in callHost is passed by value, so results can come back only by adding to the

@@ -19,19 +19,6 @@ Module ModUtils
         End Try
     End Function
 
-    Public Function GetStreamAsByteArray(stream As System.IO.Stream) As Byte()
-
-        ' Requires a stream that reports Length. Lengths above Integer.MaxValue make
-        ' Convert.ToInt32 throw OverflowException.
-        Dim streamLength As Integer = Convert.ToInt32(stream.Length)
-        Dim fileData As Byte() = New Byte(streamLength - 1) {}
-        ' Read the file into a byte array
-        stream.Read(fileData, 0, streamLength)
-        ' The caller's stream is closed here and cannot be reused afterwards.
-        stream.Close()
-        Return fileData
-    End Function
-
     Public Function translateProjectType(typ As PublicEnums.projectTypes)
 
         Select Case typ

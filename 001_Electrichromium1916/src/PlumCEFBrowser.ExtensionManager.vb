@@ -2,7 +2,9 @@ Imports System.Reflection
 Imports System.IO
 
 
-Public Class ExtensionManager
+Partial Public Class PlumCEFBrowser
+    Implements IExtensionAPI
+
     Dim _dicPlugins As New Dictionary(Of String, IElectricPlumExtension)
     Dim _pluginSchemes As New Dictionary(Of String, CustomScheme)
     ''' <summary>
@@ -53,6 +55,33 @@ Public Class ExtensionManager
                 End Try
             Next
         End If
+    End Sub
+
+    ''' <summary>
+    ''' The plug-in whose objectName begins the method, as in "objectName.functionName", or Nothing.
+    ''' </summary>
+    Private Function getPluginForMethod(ByVal method As String) As IElectricPlumExtension
+        For Each plg As IElectricPlumExtension In _dicPlugins.Values
+            If method.StartsWith(plg.objectName & ".") Then Return plg
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' A request on a plug-in's custom scheme goes to the plug-ins that declared the scheme.
+    ''' </summary>
+    Public Sub processCustomSchemeRequest(ByVal scheme As String, ByVal uri As String, ByVal postData As Dictionary(Of String, Object), ByRef responseMimeType As String, ByRef response As String)
+        If Not _pluginSchemes.ContainsKey(scheme) Then Return
+        For Each plg As IElectricPlumExtension In _dicPlugins.Values
+            If plg.getCustomSchemes().Exists(Function(cs) cs.uriPrefix = scheme) Then plg.processCustomSchemeRequest(uri, postData, responseMimeType, response)
+        Next
+    End Sub
+
+    Private Sub closeDownPlugins()
+        For Each plg As IElectricPlumExtension In _dicPlugins.Values
+            plg.closeDown()
+        Next
+        _dicPlugins.Clear()
     End Sub
 
 End Class
