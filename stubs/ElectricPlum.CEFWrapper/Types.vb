@@ -247,7 +247,7 @@ Public Class CefAuthCallback
     Friend Answered As Boolean
 
     Public Sub [Continue](username As String, password As String)
-        UserName = username
+        Me.UserName = username
         Me.Password = password
         Answered = True
     End Sub
