@@ -123,7 +123,7 @@ Partial Public Class test
                     pnlWebHost.Top = _skin.viewportYPortrait * _scale
                 End If
 
-                Dim skinPath As String = IO.Path.Combine(My.Application.Info.DirectoryPath, "skins\" & IIf(_orientation = orientations.orient_Portrait, _skin.portraitImage, _skin.landscapeImage))
+                Dim skinPath As String = IO.Path.Combine(My.Application.Info.DirectoryPath, "skins", IIf(_orientation = orientations.orient_Portrait, _skin.portraitImage, _skin.landscapeImage))
 
                 ' If the skin image is missing, the previous BackgroundImage is kept rather than
                 ' cleared.
@@ -140,7 +140,7 @@ Partial Public Class test
         Else
             BackgroundImage = Nothing
 
-            Dim skinPath As String = IO.Path.Combine(My.Application.Info.DirectoryPath, "skins\bg2.png")
+            Dim skinPath As String = IO.Path.Combine(My.Application.Info.DirectoryPath, "skins", "bg2.png")
             If My.Computer.FileSystem.FileExists(skinPath) Then
                 Dim bg As Bitmap
                 bg = New Bitmap(skinPath)

@@ -16,6 +16,8 @@ Partial Public Class test
     Private Enum commandBarState As Integer
         commandBar_Standard = 1
         commandBar_Compact = 2
+        commandBar_Off = 3
+        commandBar_FastForward = 4
     End Enum
 
     Private Enum orientation As Integer

@@ -51,11 +51,6 @@ Partial Public Class test
     Private XDBroacast As IXDBroadcaster
     Private _XDMessagingClient As XDMessaging.XDMessagingClient
 
-    Private Enum orientations
-        orient_Portrait
-        orient_Landscape
-    End Enum
-
     Private _orientation As orientations = orientations.orient_Portrait
     Private _drag As Boolean = False
     Private _mouseX As Integer = 0
@@ -92,11 +87,6 @@ Partial Public Class test
     Private _fullScreen As Boolean = False
     Private _fullScreenWindowsDesktopMode As Boolean = False
     Private _pageRequestedFullScreenViaMetaTag As Boolean = False
-    Private Enum commandBarState
-        commandBar_Off
-        commandBar_FastForward
-        commandBar_Standard
-    End Enum
     Private _commandBarState As commandBarState = commandBarState.commandBar_Standard
     Private _newPanelHeight As Integer = 0
     Private _newPanelVisible As Boolean = True

@@ -1,0 +1,11 @@
+CREATE TABLE IF NOT EXISTS devices (id INTEGER PRIMARY KEY, "desc" TEXT NOT NULL, width INTEGER NOT NULL, height INTEGER NOT NULL, ua TEXT NOT NULL, topChromeHeight INTEGER NOT NULL, topChromeHeightOnScroll INTEGER NOT NULL, topStatusBarOnlyHeight INTEGER NOT NULL, bottomChromeHt INTEGER NOT NULL);
+CREATE TABLE IF NOT EXISTS projects (guid TEXT PRIMARY KEY, name TEXT NOT NULL, folder TEXT NOT NULL, startPage TEXT NOT NULL);
+CREATE TABLE IF NOT EXISTS projectPrefs (guid TEXT NOT NULL, name TEXT NOT NULL, value TEXT NOT NULL, PRIMARY KEY (guid, name));
+CREATE TABLE IF NOT EXISTS globalPrefs (name TEXT PRIMARY KEY, value TEXT NOT NULL);
+INSERT OR IGNORE INTO devices VALUES (0, 'Desktop Browser (resizable)', 1024, 768, 'Mozilla/5.0 (Windows NT 10.0; Win64; x64) AppleWebKit/537.36 (KHTML, like Gecko) Chrome/49.0.2623.87 Safari/537.36', 32, 32, 0, 0);
+INSERT OR IGNORE INTO devices VALUES (1, 'iPhone 5', 320, 568, 'Mozilla/5.0 (iPhone; CPU iPhone OS 9_1 like Mac OS X) AppleWebKit/601.1.46 (KHTML, like Gecko) Version/9.0 Mobile/13B143 Safari/601.1', 64, 40, 20, 44);
+INSERT OR IGNORE INTO devices VALUES (2, 'iPad 2', 768, 1024, 'Mozilla/5.0 (iPad; CPU OS 9_1 like Mac OS X) AppleWebKit/601.1.46 (KHTML, like Gecko) Version/9.0 Mobile/13B143 Safari/601.1', 64, 40, 20, 44);
+INSERT OR IGNORE INTO devices VALUES (3, 'Android Phone (Nexus 5)', 360, 640, 'Mozilla/5.0 (Linux; Android 6.0; Nexus 5 Build/MRA58N) AppleWebKit/537.36 (KHTML, like Gecko) Chrome/49.0.2623.91 Mobile Safari/537.36', 80, 24, 24, 0);
+INSERT OR IGNORE INTO devices VALUES (4, 'Android Tablet (Nexus 7)', 600, 960, 'Mozilla/5.0 (Linux; Android 6.0; Nexus 7 Build/MRA51D) AppleWebKit/537.36 (KHTML, like Gecko) Chrome/49.0.2623.91 Safari/537.36', 80, 24, 24, 0);
+INSERT OR IGNORE INTO devices VALUES (5, 'Desktop Browser 1280x800', 1280, 800, 'Mozilla/5.0 (Windows NT 10.0; Win64; x64) AppleWebKit/537.36 (KHTML, like Gecko) Chrome/49.0.2623.87 Safari/537.36', 32, 32, 0, 0);
+INSERT OR IGNORE INTO projects VALUES ('3F32DD01-4B6F-45BA-B8CD-34D56FE9EB5A', 'Ad-Hoc Instance', '', '');

@@ -1,0 +1,245 @@
+Option Compare Text
+
+Imports System.Web.Script.Serialization
+Imports ElectricPlum.CEFWrapper
+
+''' <summary>
+''' Start-up of the simulator and of the admin window, the project and its settings, and the
+''' handlers that keep the window in step with the browser.
+''' </summary>
+Partial Public Class test
+    Inherits System.Windows.Forms.Form
+
+#Region "Start-up"
+
+    ''' <summary>
+    ''' The admin (or the helper a simulator started) shows the project list. A simulator lays out
+    ''' its device, joins the global and project channels, announces itself and opens the /URL=
+    ''' address or the project's start page.
+    ''' </summary>
+    Private Sub test_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        _initialLaunch = True
+        _xd.RegisterChannel("HTML5.Assist_Global")
+
+        If applicationMode = AppMode.appMode_ProjectAdmin Then
+            If weWereLaunchedByASimulator() Then
+                gOpenInstances(gForceAddGUID) = True
+                Me.StartPosition = FormStartPosition.Manual
+                Me.Top = -32000
+            Else
+                Me.Text = ADMIN_CONSOLE_WINDOW_TITLE
+                Me.FormBorderStyle = Windows.Forms.FormBorderStyle.Sizable
+                Me.ControlBox = True
+                Me.MinimizeBox = True
+                Me.ClientSize = New Size(640, 480)
+                sendGlobalMessage("adminConsoleLoaded")
+            End If
+            pnlWebHost.Dock = DockStyle.Fill
+            PlumCEFBrowser1.Navigate("res://chrome.html")
+            Timer2.Enabled = True
+            Exit Sub
+        End If
+
+        _xd.RegisterChannel(_thisProject.guid)
+        If isMainInstance() Then
+            sendGlobalMessage("simulatorActive")
+            sendGlobalMessage("isAdminRunning")
+            Timer1.Enabled = True
+        Else
+            sendProcessMessage("child_open")
+        End If
+
+        _browserChromeStyle = CType(Val(dataAccess.getProjectPref(_thisProject.guid, "chrome", BrowserChromeStyles.chrome_All)), BrowserChromeStyles)
+        If gForceDeviceID <> 0 Then
+            doLoadDevice(gForceDeviceID, Nothing, False)
+        Else
+            doLoadDevice(CInt(Val(dataAccess.getProjectPref(_thisProject.guid, "activeDevice", "0"))), Nothing, False)
+        End If
+
+        Me.BeginInvoke(New InstallFileSystemWatchersDelegate(AddressOf installFileSystemWatchers))
+        Timer2.Enabled = True
+
+        If gForceURL.Length > 0 Then
+            doNav(gForceURL)
+        Else
+            reloadStartPage()
+        End If
+    End Sub
+
+    Private Sub loadGlobalSettings()
+        _codeEditor = dataAccess.getGlobalPref("codeEditor", "notepad.exe")
+    End Sub
+
+    ''' <summary>
+    ''' Loads the project of /GUID= (or /BLANK). Its start page is a URL, or a file in its folder.
+    ''' </summary>
+    Private Function loadProject() As Boolean
+        _thisProject = dataAccess.loadProjectByProjectGUID(gProjectGUID)
+        If _thisProject Is Nothing Then Return False
+
+        _simTouchEvents = (dataAccess.getProjectPref(_thisProject.guid, "touchEvents", "0") = "1")
+        _projectStartPageIsURL = _thisProject.startPage.StartsWith("http://") OrElse _thisProject.startPage.StartsWith("https://")
+        If _projectStartPageIsURL Then
+            _projectLaunchType = "url"
+            _projectStartPageFullPath = _thisProject.startPage
+        ElseIf _thisProject.startPage.Length > 0 Then
+            _projectLaunchType = "file"
+            _projectStartPageFullPath = New Uri(IO.Path.Combine(_thisProject.folder, _thisProject.startPage)).AbsoluteUri
+        End If
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' The browser cache lives in the project's folder; clear empties it first.
+    ''' </summary>
+    Private Sub createProjectCacheFolder(ByVal clear As Boolean)
+        If _thisProject.folder.Length = 0 Then Return
+        Dim cache As String = IO.Path.Combine(_thisProject.folder, "HTML5Assist_Browser_Cache")
+        If clear AndAlso IO.Directory.Exists(cache) Then IO.Directory.Delete(cache, True)
+        IO.Directory.CreateDirectory(cache)
+    End Sub
+
+    Private Sub installFileSystemWatchers()
+        If _thisProject.folder.Length = 0 OrElse Not IO.Directory.Exists(_thisProject.folder) Then Return
+        _projectFolderFileSystemWatcher = New IO.FileSystemWatcher(_thisProject.folder)
+        _projectFolderFileSystemWatcher.IncludeSubdirectories = True
+        _projectFolderFileSystemWatcher.SynchronizingObject = Me
+        _projectFolderFileSystemWatcher.EnableRaisingEvents = True
+    End Sub
+
+    ''' <summary>
+    ''' Hands the admin page the projects, each marked when a simulator of it is running.
+    ''' </summary>
+    Private Sub loadProjectList(ByVal fromDictionary As Boolean)
+        Dim list As New List(Of Dictionary(Of String, Object))
+        For Each p As HTMLAssistProject In dataAccess.getAllProjects()
+            list.Add(New Dictionary(Of String, Object) From {{"guid", p.guid}, {"name", p.name}, {"folder", p.folder}, {"open", gOpenInstances.ContainsKey(p.guid)}})
+        Next
+        PlumCEFBrowser1.executeJavaScriptAsync("showProjects(" & New JavaScriptSerializer().Serialize(list) & ");")
+    End Sub
+
+#End Region
+
+#Region "Window"
+
+    ''' <summary>
+    ''' Keeps the window's centre where it was after a change of size.
+    ''' </summary>
+    Private Sub anchorPositionAfterDimensionChange(ByVal prevWidth As Integer, ByVal prevHeight As Integer)
+        Me.Left += (prevWidth - Me.Width) \ 2
+        Me.Top += (prevHeight - Me.Height) \ 2
+    End Sub
+
+    Private Sub test_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
+        If _didInitialRefresh Then Exit Sub
+        _didInitialRefresh = True
+        PlumCEFBrowser1.RefreshWindowDimensions()
+        positionAllChrome()
+    End Sub
+
+    ''' <summary>
+    ''' The resizable desktop browser's viewport follows the window, inside its margins.
+    ''' </summary>
+    Private Sub test_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
+        If resizableDesktopBrowserMode() AndAlso Not _fullScreenDesktop AndAlso pnlWebHost.Dock = DockStyle.None Then
+            pnlWebHost.Size = New Size(CInt(ClientSize.Width - 20 * _scale), CInt(ClientSize.Height - 60 * _scale))
+        End If
+        PlumCEFBrowser1.RefreshWindowDimensions()
+        updateLabelCaptions()
+    End Sub
+
+    ''' <summary>
+    ''' Waits for an admin to answer isAdminRunning; when none does, starts the helper.
+    ''' </summary>
+    Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Timer1.Tick
+        Static waited As Integer = 0
+        waited += Timer1.Interval
+        If _adminFound Then
+            Timer1.Enabled = False
+        ElseIf waited >= 2000 Then
+            Timer1.Enabled = False
+            Process.Start(IO.Path.Combine(My.Application.Info.DirectoryPath, "HTML5Assist.exe"), My.MyApplication.ADD_GUID & _thisProject.guid & " " & My.MyApplication.SIMULATOR_PROCESS_ID & Process.GetCurrentProcess.Id)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' A simulator tells its linked instances to close and the admin that it has gone, unless it
+    ''' is restarting; a linked instance says goodbye. The admin window closes every simulator.
+    ''' </summary>
+    Private Sub test_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
+        Timer1.Enabled = False
+        _stopListening = True
+        If applicationMode = AppMode.appMode_IDE Then
+            If isMainInstance() Then
+                sendProcessMessage("close")
+                If Not _restartingAChildSimulator Then sendGlobalMessage("projectClose")
+            Else
+                sendProcessMessage("child_close")
+            End If
+        ElseIf Not weWereLaunchedByASimulator() Then
+            sendGlobalMessage("closeAll")
+        End If
+    End Sub
+
+#End Region
+
+#Region "Menu"
+
+    Private Sub simClick(ByVal sender As Object, ByVal e As System.EventArgs)
+        doLoadDevice(CInt(CType(sender, ToolStripMenuItem).Tag), _activeDevice, True, True)
+    End Sub
+
+    ''' <summary>
+    ''' Starts a linked instance of this project on the chosen device, at the current address.
+    ''' </summary>
+    Private Sub newInstanceClick(ByVal sender As Object, ByVal e As System.EventArgs)
+        Process.Start(IO.Path.Combine(My.Application.Info.DirectoryPath, "HTML5Assist.exe"),
+                      My.MyApplication.LAUNCH_CMD & _thisProject.guid & " " & My.MyApplication.DEVICE_CMD & CType(sender, ToolStripMenuItem).Tag.ToString & " " & Chr(34) & My.MyApplication.LAUNCH_URL & PlumCEFBrowser1.url & Chr(34))
+    End Sub
+
+    Private Sub ShowDeveloperToolsToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ShowDeveloperToolsToolStripMenuItem.Click
+        doShowDevTools()
+    End Sub
+
+    Private Sub TextBox1_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles TextBox1.KeyDown
+        If e.KeyCode = Keys.Enter Then
+            e.SuppressKeyPress = True
+            doNav(TextBox1.Text)
+        End If
+    End Sub
+
+#End Region
+
+#Region "Browser events"
+
+    Private Sub PlumCEFBrowser1_OnCEFLoadingStateChange(ByVal browser As CefBrowser, ByVal isLoading As Boolean, ByVal canGoBack As Boolean, ByVal canGoForward As Boolean) Handles PlumCEFBrowser1.OnCEFLoadingStateChange
+        _loadingPage = isLoading
+        _canGoBack = canGoBack
+        _canGoForward = canGoForward
+    End Sub
+
+    ''' <summary>
+    ''' A navigation is passed on to the linked instances, unless it came from one of them.
+    ''' </summary>
+    Private Sub PlumCEFBrowser1_OnCEFAddressChange(ByVal browser As CefBrowser, ByVal frame As CefFrame, ByVal url As String) Handles PlumCEFBrowser1.OnCEFAddressChange
+        TextBox1.Text = url
+        If applicationMode <> AppMode.appMode_IDE Then Exit Sub
+        If _supressBroadcastingNavigateMessage Then
+            _supressBroadcastingNavigateMessage = False
+        Else
+            sendProcessMessage("|nav|" & url)
+        End If
+    End Sub
+
+    Private Sub PlumCEFBrowser1_OnCEFLoadEnd(ByVal browser As CefBrowser, ByVal frame As CefFrame, ByVal httpStatusCode As Integer) Handles PlumCEFBrowser1.OnCEFLoadEnd
+        _completedAPageLoad = True
+        If applicationMode = AppMode.appMode_ProjectAdmin Then
+            loadProjectList(False)
+        Else
+            updateLabelCaptions()
+        End If
+    End Sub
+
+#End Region
+
+End Class

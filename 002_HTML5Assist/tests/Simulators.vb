@@ -1,0 +1,141 @@
+Imports System.IO
+Imports System.Threading
+Imports Mono.Data.Sqlite
+Imports XDMessaging
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' A settings folder with one project (a folder with two pages), and the global channel's
+''' messages. It answers isAdminRunning as the admin window would, so no helper is started.
+''' </summary>
+Public Class Workspace
+    Implements IDisposable
+
+    Public Const BLANK_GUID As String = "3F32DD01-4B6F-45BA-B8CD-34D56FE9EB5A"
+    Public ReadOnly Root As String = Path.Combine(Path.GetTempPath(), "h5a-" & Guid.NewGuid.ToString("N"))
+    Public ReadOnly ProjectGuid As String = Guid.NewGuid.ToString.ToUpper
+    Public ReadOnly ProjectFolder As String = Path.Combine(Root, "site")
+    Public ReadOnly Messages As New List(Of String)
+    Private ReadOnly _xd As New XDMessagingClient
+    Private ReadOnly _listener As IXDListener
+    Private ReadOnly _broadcaster As IXDBroadcaster
+
+    Public Sub New()
+        Directory.CreateDirectory(ProjectFolder)
+        File.WriteAllText(Path.Combine(ProjectFolder, "index.html"), "<title>Start</title><script>var __haAPI = {};</script>")
+        File.WriteAllText(Path.Combine(ProjectFolder, "page2.html"), "<title>Second</title><script>var __haAPI = {};</script>")
+        ModGlobals.settingsDirectory = Path.Combine(Root, "HTML5Assist")
+        ModGlobals.dataAccess = New DataAccess()
+        Using cn As New SqliteConnection("Data Source=" & Path.Combine(ModGlobals.settingsDirectory, "HTML5Assist.db")), cmd As New SqliteCommand("INSERT INTO projects VALUES (@g, 'Sample site', @f, 'index.html')", cn)
+            cn.Open()
+            cmd.Parameters.AddWithValue("@g", ProjectGuid)
+            cmd.Parameters.AddWithValue("@f", ProjectFolder)
+            cmd.ExecuteNonQuery()
+        End Using
+        _listener = _xd.Listeners.GetListenerForMode(XDTransportMode.HighPerformanceUI)
+        _broadcaster = _xd.Broadcasters.GetBroadcasterForMode(XDTransportMode.HighPerformanceUI)
+        AddHandler _listener.MessageReceived, Sub(s, e)
+                                                   SyncLock Messages
+                                                       Messages.Add(e.DataGram.Message)
+                                                   End SyncLock
+                                                   If e.DataGram.Message.EndsWith("^isAdminRunning") Then Send("globalBroadcast^adminIsRunning")
+                                               End Sub
+        _listener.RegisterChannel("HTML5.Assist_Global")
+        _listener.RegisterChannel(ProjectGuid)
+        _listener.RegisterChannel(BLANK_GUID)
+    End Sub
+
+    Public Function PageUrl(name As String) As String
+        Return New Uri(Path.Combine(ProjectFolder, name)).AbsoluteUri
+    End Function
+
+    Public Sub Send(message As String, Optional channel As String = "HTML5.Assist_Global")
+        _broadcaster.SendToChannel(channel, message)
+    End Sub
+
+    Public Function Heard(suffix As String, Optional ms As Integer = 20000) As Boolean
+        Return WaitFor(Function()
+                           SyncLock Messages
+                               Return Messages.Exists(Function(m) m.EndsWith(suffix))
+                           End SyncLock
+                       End Function, ms)
+    End Function
+
+    ''' <summary>Starts the program as its user does, with this workspace's settings folder.</summary>
+    Public Function Start(args As String) As Process
+        Dim exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "HTML5Assist.exe")
+        Dim psi As New ProcessStartInfo("mono", """" & exe & """ " & args) With {.UseShellExecute = False}
+        psi.EnvironmentVariables("XDG_DATA_HOME") = Root
+        psi.EnvironmentVariables("MONO_IOMAP") = "all"
+        Return Process.Start(psi)
+    End Function
+
+    ''' <summary>Sends closeAll, as the admin does, and waits for the process to end.</summary>
+    Public Sub CloseAll(p As Process)
+        Send("globalBroadcast^closeAll")
+        If Not p.WaitForExit(15000) Then p.Kill()
+        Assert.True(p.HasExited)
+    End Sub
+
+    Public Shared Function WaitFor(condition As Func(Of Boolean), Optional ms As Integer = 10000) As Boolean
+        Dim t As Integer = Environment.TickCount
+        Do Until condition()
+            If Environment.TickCount - t > ms Then Return False
+            Application.DoEvents()
+            Thread.Sleep(10)
+        Loop
+        Return True
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Try
+            Directory.Delete(Root, True)
+        Catch
+        End Try
+    End Sub
+End Class
+
+''' <summary>
+''' The simulator window in this process, made as My.Application makes it after its start-up has
+''' set the switches of /GUID=.
+''' </summary>
+Public Class Simulator
+    Implements IDisposable
+
+    Public ReadOnly Form As test
+    Public ReadOnly Workspace As New Workspace
+
+    Public Sub New()
+        ModGlobals.loadSkins()
+        ModGlobals.gProjectGUID = Workspace.ProjectGuid
+        ModGlobals.applicationMode = PublicEnums.AppMode.appMode_IDE
+        ModGlobals.gForceURL = ""
+        ModGlobals.gForceDeviceID = 0
+        Form = New test()
+        Form.Show()
+        Assert.True(Workspace.WaitFor(Function() Form.PlumCEFBrowser1.url = Workspace.PageUrl("index.html")))
+    End Sub
+
+    ''' <summary>Right-clicks the window, as the user opens the menu.</summary>
+    Public Sub OpenMenu()
+        GetType(Control).GetMethod("OnMouseUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Form, {New MouseEventArgs(MouseButtons.Right, 1, 20, 20, 0)})
+        Application.DoEvents()
+    End Sub
+
+    Public Sub Go(url As String)
+        Form.PlumCEFBrowser1.Navigate(url)
+        Assert.True(Workspace.WaitFor(Function() Form.PlumCEFBrowser1.url = url))
+    End Sub
+
+    Public Function Eval(code As String) As String
+        Return Form.PlumCEFBrowser1.executeJavaScriptWithResult(code)
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Form.ContextMenuStrip1.Close()
+        Form.Close()
+        Form.Dispose()
+        Workspace.Dispose()
+    End Sub
+End Class
