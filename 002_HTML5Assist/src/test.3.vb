@@ -157,6 +157,7 @@ Partial Public Class test
                 If resizableDesktopBrowserMode() Then
 
                     FormBorderStyle = Windows.Forms.FormBorderStyle.Sizable
+                    pnlWebHost.Dock = DockStyle.None
 
                     '// space for ctx - menu
                     ClientSize = New System.Drawing.Size((_activeDevice.width + 20) * _scale, (_activeDevice.height + 60) * _scale)
@@ -804,8 +805,7 @@ Partial Public Class test
     Private Sub ToolStripMenuItem3_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem3.Click
         Try
             If _codeEditor.Length > 0 Then
-                Dim path As String = HttpUtility.UrlDecode(PlumCEFBrowser1.url.ToLower.Replace("file:///", ""))
-                path = path.Replace("/", "\")
+                Dim path As String = New Uri(PlumCEFBrowser1.url).LocalPath
                 Process.Start(_codeEditor, Chr(34) & path & Chr(34))
             End If
         Catch ex As Exception

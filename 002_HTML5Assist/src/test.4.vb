@@ -232,7 +232,8 @@ Partial Public Class test
 
             ' Opening the saved image is on by default (preference "1").
             If (dataAccess.getGlobalPref("screenShotOpen", "1") = "1") Then
-                System.Diagnostics.Process.Start(filIn)
+                ' A document is not started itself under mono: the desktop's opener opens it.
+                If Environment.OSVersion.Platform = PlatformID.Unix Then System.Diagnostics.Process.Start("xdg-open", Chr(34) & filIn & Chr(34)) Else System.Diagnostics.Process.Start(filIn)
             End If
 
         Catch ex As Exception

@@ -2,12 +2,6 @@ Imports ElectricPlum.CEFWrapper
 
 Public Class DeviceTests
 
-    Private Shared Sub Choose(sim As Simulator, deviceID As Integer)
-        sim.OpenMenu()
-        sim.Form.mnuSimulate.DropDownItems.Cast(Of ToolStripMenuItem).First(Function(i) CInt(i.Tag) = deviceID).PerformClick()
-        Application.DoEvents()
-    End Sub
-
     <Fact>
     Public Sub SimulateLaysOutTheDeviceReloadsWithItsUserAgentAndSavesIt()
         Using sim As New Simulator
@@ -15,14 +9,14 @@ Public Class DeviceTests
             AddHandler sim.Form.PlumCEFBrowser1.OnCefBeforeResourceLoad, Sub(b As CefBrowser, f As CefFrame, r As CefRequest, ByRef rv As CefReturnValue) agents.Add(r.GetHeaderMap()("User-Agent"))
             Dim devices As Dictionary(Of Integer, Device) = ModGlobals.dataAccess.getAllDevices()
 
-            Choose(sim, 1)
+            sim.ChooseDevice(1)
             Assert.True(Workspace.WaitFor(Function() agents.Contains(devices(1).ua)))
             Assert.Equal(New Size(380, 800), sim.Form.Size)
             Assert.Equal(New Size(320, 568), sim.Form.pnlWebHost.ClientSize)
             Assert.NotNull(sim.Form.BackgroundImage)
             Assert.Equal("1", ModGlobals.dataAccess.getProjectPref(sim.Workspace.ProjectGuid, "activeDevice", ""))
 
-            Choose(sim, 3)
+            sim.ChooseDevice(3)
             Assert.True(Workspace.WaitFor(Function() agents.Contains(devices(3).ua)))
             Assert.Equal(New Size(380, 760), sim.Form.ClientSize)
             Assert.Equal(New Size(360, 640), sim.Form.pnlWebHost.ClientSize)

@@ -12,6 +12,8 @@ Imports XDMessaging
 Public Class Workspace
     Implements IDisposable
 
+    ''' <summary>What a page of the project defines: the API object the simulator sets, and print.</summary>
+    Private Const PAGE_SCRIPT As String = "<script>var __haAPI = {}; window.print = function () { window.printed = true; };</script>"
     Public Const BLANK_GUID As String = "3F32DD01-4B6F-45BA-B8CD-34D56FE9EB5A"
     Public ReadOnly Root As String = Path.Combine(Path.GetTempPath(), "h5a-" & Guid.NewGuid.ToString("N"))
     Public ReadOnly ProjectGuid As String = Guid.NewGuid.ToString.ToUpper
@@ -23,8 +25,8 @@ Public Class Workspace
 
     Public Sub New()
         Directory.CreateDirectory(ProjectFolder)
-        File.WriteAllText(Path.Combine(ProjectFolder, "index.html"), "<title>Start</title><script>var __haAPI = {};</script>")
-        File.WriteAllText(Path.Combine(ProjectFolder, "page2.html"), "<title>Second</title><script>var __haAPI = {};</script>")
+        File.WriteAllText(Path.Combine(ProjectFolder, "index.html"), "<title>Start</title>" & PAGE_SCRIPT)
+        File.WriteAllText(Path.Combine(ProjectFolder, "page2.html"), "<title>Second</title>" & PAGE_SCRIPT)
         ModGlobals.settingsDirectory = Path.Combine(Root, "HTML5Assist")
         ModGlobals.dataAccess = New DataAccess()
         Using cn As New SqliteConnection("Data Source=" & Path.Combine(ModGlobals.settingsDirectory, "HTML5Assist.db")), cmd As New SqliteCommand("INSERT INTO projects VALUES (@g, 'Sample site', @f, 'index.html')", cn)
@@ -106,7 +108,8 @@ Public Class Simulator
     Public ReadOnly Form As test
     Public ReadOnly Workspace As New Workspace
 
-    Public Sub New()
+    Public Sub New(Optional prepare As Action(Of Workspace) = Nothing)
+        If prepare IsNot Nothing Then prepare(Workspace)
         ModGlobals.loadSkins()
         ModGlobals.gProjectGUID = Workspace.ProjectGuid
         ModGlobals.applicationMode = PublicEnums.AppMode.appMode_IDE
@@ -122,6 +125,40 @@ Public Class Simulator
         GetType(Control).GetMethod("OnMouseUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Form, {New MouseEventArgs(MouseButtons.Right, 1, 20, 20, 0)})
         Application.DoEvents()
     End Sub
+
+    ''' <summary>Clicks an item of the simulator's menu, opened first as the user opens it.</summary>
+    Public Sub Click(item As ToolStripMenuItem)
+        OpenMenu()
+        item.PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    Public Sub ChooseDevice(deviceID As Integer)
+        OpenMenu()
+        Click(Form.mnuSimulate.DropDownItems.Cast(Of ToolStripMenuItem).First(Function(i) CInt(i.Tag) = deviceID))
+    End Sub
+
+    ''' <summary>When a window that fits opens (a dialog the next click shows), acts on it as the user would.</summary>
+    Public Shared Sub WhenOpen(fits As Func(Of Form, Boolean), act As Action(Of Form))
+        Dim t As New System.Windows.Forms.Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               Dim f As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(fits)
+                               If f Is Nothing OrElse Not f.Visible Then Return
+                               t.Stop()
+                               act(f)
+                           End Sub
+        t.Start()
+    End Sub
+
+    ''' <summary>The first control under parent of type T that fits.</summary>
+    Public Shared Function Find(Of T As Control)(parent As Control, fits As Func(Of T, Boolean)) As T
+        For Each c As Control In parent.Controls
+            If TypeOf c Is T AndAlso fits(CType(c, T)) Then Return CType(c, T)
+            Dim inner As T = Find(c, fits)
+            If inner IsNot Nothing Then Return inner
+        Next
+        Return Nothing
+    End Function
 
     Public Sub Go(url As String)
         Form.PlumCEFBrowser1.Navigate(url)

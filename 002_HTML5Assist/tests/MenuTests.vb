@@ -1,0 +1,86 @@
+Imports System.IO
+
+Public Class LayoutMenuTests
+
+    <Fact>
+    Public Sub RotateSwapsWindowAndViewportButNotInDesktopMode()
+        Using sim As New Simulator
+            Dim desktop As Size = sim.Form.Size
+            sim.Click(sim.Form.ToolStripMenuItem6)
+            Assert.Equal(desktop, sim.Form.Size)
+
+            sim.ChooseDevice(3)
+            sim.Click(sim.Form.ToolStripMenuItem6)
+            Assert.Equal(New Size(760, 380), sim.Form.ClientSize)
+            Assert.Equal(New Size(640, 360), sim.Form.pnlWebHost.ClientSize)
+            sim.Click(sim.Form.ToolStripMenuItem6)
+            Assert.Equal(New Size(380, 760), sim.Form.ClientSize)
+            Assert.Equal(New Size(360, 640), sim.Form.pnlWebHost.ClientSize)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ChromeModesSetTheTopPanelAndTellThePage()
+        Using sim As New Simulator
+            sim.ChooseDevice(1)
+            sim.Click(sim.Form.ShowCompactChromeToolStripMenuItem)
+            Assert.Equal(40, sim.Form.Panel1.Height)
+            Assert.Equal("false", sim.Eval("__haAPI.fullScreen"))
+            sim.Click(sim.Form.NoChromeFullScreenToolStripMenuItem)
+            Assert.Equal(20, sim.Form.Panel1.Height)
+            Assert.Equal("true", sim.Eval("__haAPI.fullScreen"))
+            sim.Click(sim.Form.ShowAllChromeToolStripMenuItem)
+            Assert.Equal(64, sim.Form.Panel1.Height)
+            Assert.Equal("false", sim.Eval("__haAPI.fullScreen"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FullScreenDesktopFillsTheScreenAndASecondToggleRestores()
+        Using sim As New Simulator
+            Dim size As Size = sim.Form.Size, location As Point = sim.Form.Location, viewport As Size = sim.Form.pnlWebHost.Size
+            sim.Click(sim.Form.ToolStripMenuItem12)
+            Assert.Equal(Screen.FromControl(sim.Form).Bounds, sim.Form.Bounds)
+            sim.Click(sim.Form.ToolStripMenuItem12)
+            Assert.Equal(size, sim.Form.Size)
+            Assert.Equal(location, sim.Form.Location)
+            Assert.Equal(viewport, sim.Form.pnlWebHost.Size)
+        End Using
+    End Sub
+End Class
+
+Public Class NavigationMenuTests
+
+    <Fact>
+    Public Sub TheAddressBarGoesWhereTheUserTypes()
+        Using sim As New Simulator
+            sim.Click(sim.Form.ToolStripMenuItem1)
+            Assert.True(sim.Form.TextBox1.Visible)
+            sim.Form.TextBox1.Text = sim.Workspace.PageUrl("page2.html")
+            GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(sim.Form.TextBox1, {New KeyEventArgs(Keys.Enter)})
+            Assert.True(Workspace.WaitFor(Function() sim.Form.PlumCEFBrowser1.url = sim.Workspace.PageUrl("page2.html")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BackForwardReloadStartPageAndPrint()
+        Using sim As New Simulator
+            Dim index As String = sim.Workspace.PageUrl("index.html"), page2 As String = sim.Workspace.PageUrl("page2.html")
+            sim.Go(page2)
+            sim.Click(sim.Form.mnuBack)
+            Assert.True(Workspace.WaitFor(Function() sim.Form.PlumCEFBrowser1.url = index))
+            sim.Click(sim.Form.mnuForward)
+            Assert.True(Workspace.WaitFor(Function() sim.Form.PlumCEFBrowser1.url = page2))
+
+            Dim starts As Integer = 0
+            AddHandler sim.Form.PlumCEFBrowser1.OnCEFLoadStart, Sub(b, f) starts += 1
+            sim.Click(sim.Form.mnuReload)
+            Assert.True(Workspace.WaitFor(Function() starts = 1))
+            sim.Click(sim.Form.ToolStripMenuItem7)
+            Assert.True(Workspace.WaitFor(Function() sim.Form.PlumCEFBrowser1.url = index))
+
+            sim.Click(sim.Form.mnuPrint)
+            Assert.Equal("true", sim.Eval("window.printed"))
+        End Using
+    End Sub
+End Class
