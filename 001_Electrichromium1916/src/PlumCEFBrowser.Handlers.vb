@@ -447,7 +447,11 @@ Partial Public Class PlumCEFBrowser
         RaiseEvent OnCEFTitleChange(browser, title)
     End Sub
 
+    ''' <summary>
+    ''' The blank page the browser starts on is the control's own: the host is not told of it.
+    ''' </summary>
     Public Sub OnAddressChange(browser As CefBrowser, frame As CefFrame, url As String) Implements IDisplayHandler.OnAddressChange
+        If Not _aboutBlankLoaded Then Return
         _url = url
         RaiseEvent OnCEFAddressChange(browser, frame, url)
     End Sub

@@ -22,8 +22,9 @@ Public Class Workspace
     Private ReadOnly _xd As New XDMessagingClient
     Private ReadOnly _listener As IXDListener
     Private ReadOnly _broadcaster As IXDBroadcaster
+    Private _disposed As Boolean
 
-    Public Sub New()
+    Public Sub New(Optional actAsAdmin As Boolean = True)
         Directory.CreateDirectory(ProjectFolder)
         File.WriteAllText(Path.Combine(ProjectFolder, "index.html"), "<title>Start</title>" & PAGE_SCRIPT)
         File.WriteAllText(Path.Combine(ProjectFolder, "page2.html"), "<title>Second</title>" & PAGE_SCRIPT)
@@ -41,7 +42,7 @@ Public Class Workspace
                                                    SyncLock Messages
                                                        Messages.Add(e.DataGram.Message)
                                                    End SyncLock
-                                                   If e.DataGram.Message.EndsWith("^isAdminRunning") Then Send("globalBroadcast^adminIsRunning")
+                                                   If actAsAdmin AndAlso Not _disposed AndAlso e.DataGram.Message.EndsWith("^isAdminRunning") Then Send("globalBroadcast^adminIsRunning")
                                                End Sub
         _listener.RegisterChannel("HTML5.Assist_Global")
         _listener.RegisterChannel(ProjectGuid)
@@ -57,11 +58,13 @@ Public Class Workspace
     End Sub
 
     Public Function Heard(suffix As String, Optional ms As Integer = 20000) As Boolean
-        Return WaitFor(Function()
-                           SyncLock Messages
-                               Return Messages.Exists(Function(m) m.EndsWith(suffix))
-                           End SyncLock
-                       End Function, ms)
+        If WaitFor(Function()
+                       SyncLock Messages
+                           Return Messages.Exists(Function(m) m.EndsWith(suffix))
+                       End SyncLock
+                   End Function, ms) Then Return True
+        Console.WriteLine("HEARD " & String.Join(" | ", Messages))
+        Return False
     End Function
 
     ''' <summary>Starts the program as its user does, with this workspace's settings folder.</summary>
@@ -76,9 +79,31 @@ Public Class Workspace
     ''' <summary>Sends closeAll, as the admin does, and waits for the process to end.</summary>
     Public Sub CloseAll(p As Process)
         Send("globalBroadcast^closeAll")
-        If Not p.WaitForExit(15000) Then p.Kill()
-        Assert.True(p.HasExited)
+        Assert.True(WaitFor(Function() Ended(p), 15000))
     End Sub
+
+    ''' <summary>Whether the process has ended; it need not be a child of this one.</summary>
+    Public Shared Function Ended(p As Process) As Boolean
+        Try
+            Return File.ReadAllText("/proc/" & p.Id & "/stat").Contains(") Z ")
+        Catch ex As IOException
+            Return True
+        End Try
+    End Function
+
+    ''' <summary>The running processes whose command line holds the text.</summary>
+    Public Shared Function ProcessesWith(text As String) As List(Of Process)
+        Dim found As New List(Of Process)
+        For Each d As String In Directory.GetDirectories("/proc")
+            Dim pid As Integer
+            If Not Integer.TryParse(Path.GetFileName(d), pid) Then Continue For
+            Try
+                If File.ReadAllText(Path.Combine(d, "cmdline")).Replace(ChrW(0), " ").Contains(text) Then found.Add(Process.GetProcessById(pid))
+            Catch
+            End Try
+        Next
+        Return found
+    End Function
 
     Public Shared Function WaitFor(condition As Func(Of Boolean), Optional ms As Integer = 10000) As Boolean
         Dim t As Integer = Environment.TickCount
@@ -91,6 +116,7 @@ Public Class Workspace
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        _disposed = True
         Try
             Directory.Delete(Root, True)
         Catch
@@ -162,7 +188,7 @@ Public Class Simulator
 
     Public Sub Go(url As String)
         Form.PlumCEFBrowser1.Navigate(url)
-        Assert.True(Workspace.WaitFor(Function() Form.PlumCEFBrowser1.url = url))
+        Assert.True(Workspace.WaitFor(Function() Form.PlumCEFBrowser1.url = url), "at " & Form.PlumCEFBrowser1.url)
     End Sub
 
     Public Function Eval(code As String) As String

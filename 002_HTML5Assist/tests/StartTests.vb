@@ -16,7 +16,7 @@ Public Class StartTests
                 Assert.True(w.Heard("^|nav|" & w.PageUrl("page2.html")))
                 w.CloseAll(p)
             Finally
-                If Not p.HasExited Then p.Kill()
+                If Not Workspace.Ended(p) Then p.Kill()
             End Try
         End Using
     End Sub
@@ -29,7 +29,7 @@ Public Class StartTests
                 Assert.True(w.Heard("^|nav|res://error.html"))
                 w.CloseAll(p)
             Finally
-                If Not p.HasExited Then p.Kill()
+                If Not Workspace.Ended(p) Then p.Kill()
             End Try
         End Using
     End Sub
