@@ -125,7 +125,7 @@ Public Class AuthTests
     Private Shared Sub Answer(user As String, cancel As Boolean, seen As List(Of String))
         Dim t As New Timer With {.Interval = 50}
         AddHandler t.Tick, Sub()
-                               Dim f As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Name = "frmAuth")
+                               Dim f As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Name = "frmAuth" AndAlso x.Visible)
                                If f Is Nothing Then Return
                                t.Stop()
                                seen.Add(f.Controls("Label3").Text)
@@ -167,9 +167,9 @@ Public Class PluginTests
         Dim exe As String = New Uri(GetType(PluginTests).Assembly.CodeBase).LocalPath
         Dim p As New Process With {.StartInfo = New ProcessStartInfo("mono", """" & exe & """") With {.UseShellExecute = False, .RedirectStandardOutput = True}}
         p.Start()
-        Dim output As String = p.StandardOutput.ReadToEnd()
-        p.WaitForExit()
-        Assert.Equal({"echo hi", "title sample hello", "clicked ""link1""", "closed down"}, output.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(l) l.Trim()))
+        Dim output As Threading.Tasks.Task(Of String) = p.StandardOutput.ReadToEndAsync()
+        If Not output.Wait(60000) Then p.Kill()
+        Assert.Equal({"echo hi", "title sample hello", "clicked ""link1""", "closed down"}, output.Result.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(l) l.Trim()))
     End Sub
 End Class
 

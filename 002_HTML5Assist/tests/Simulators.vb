@@ -167,9 +167,11 @@ Public Class Simulator
     ''' <summary>When a window that fits opens (a dialog the next click shows), acts on it as the user would.</summary>
     Public Shared Sub WhenOpen(fits As Func(Of Form, Boolean), act As Action(Of Form))
         Dim t As New System.Windows.Forms.Timer With {.Interval = 50}
+        Dim started As Integer = Environment.TickCount
         AddHandler t.Tick, Sub()
-                               Dim f As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(fits)
-                               If f Is Nothing OrElse Not f.Visible Then Return
+                               If Environment.TickCount - started > 30000 Then t.Stop()
+                               Dim f As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Visible AndAlso fits(x))
+                               If f Is Nothing Then Return
                                t.Stop()
                                act(f)
                            End Sub
