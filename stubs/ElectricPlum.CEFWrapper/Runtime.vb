@@ -100,10 +100,6 @@ Public Class CefBrowser
         If CanGoForward Then _frame.Navigate(History(HistoryIndex + 1), 1)
     End Sub
 
-    Public Sub Reload()
-        If _frame.Url <> "" Then _frame.Navigate(_frame.Url, 0)
-    End Sub
-
     ''' <summary>Both processes live in this one: a message goes straight to the other side's handler.</summary>
     Public Function SendProcessMessage(target As CefProcessId, message As CefProcessMessage) As Boolean
         If target = CefProcessId.Renderer Then
@@ -160,10 +156,6 @@ Public Class CefBrowserHost
         Return b
     End Function
 
-    Public Function GetBrowser() As CefBrowser
-        Return _browser
-    End Function
-
     Public Function GetWindowHandle() As IntPtr
         Return If(View Is Nothing, IntPtr.Zero, View.Handle)
     End Function
@@ -182,10 +174,6 @@ Public Class CefBrowserHost
         If View IsNot Nothing AndAlso Not View.IsDisposed Then
             If TypeOf View Is Form Then DirectCast(View, Form).Close() Else View.Dispose()
         End If
-    End Sub
-
-    Public Sub SetFocus(focus As Boolean)
-        If focus AndAlso View IsNot Nothing Then View.Focus()
     End Sub
 
     Public Sub SetZoomLevel(level As Double)
@@ -229,22 +217,10 @@ Public Class CefFrame
 
     Friend Sub New(browser As CefBrowser)
         _browser = browser
-        _context = New CefV8Context(browser, Me)
+        _context = New CefV8Context()
     End Sub
 
     Public Property Url As String = ""
-
-    Public ReadOnly Property IsMain As Boolean
-        Get
-            Return True
-        End Get
-    End Property
-
-    Public ReadOnly Property Browser As CefBrowser
-        Get
-            Return _browser
-        End Get
-    End Property
 
     Public ReadOnly Property V8Context As CefV8Context
         Get
@@ -265,7 +241,7 @@ Public Class CefFrame
         visitor.Visit(_source)
     End Sub
 
-    ''' <summary>move: Nothing for a new entry, else the move through the history (-1 back, 1 forward, 0 reload).</summary>
+    ''' <summary>move: Nothing for a new entry, else the move through the history (-1 back, 1 forward).</summary>
     Friend Sub Navigate(url As String, move As Integer?)
         _browser.Post(Sub() Load(url, move))
     End Sub
@@ -311,7 +287,7 @@ Public Class CefFrame
         If dh IsNot Nothing Then dh.OnAddressChange(b, Me, url)
 
         If rph IsNot Nothing Then rph.OnContextReleased(b, Me, _context)
-        _context = New CefV8Context(b, Me)
+        _context = New CefV8Context()
         If rph IsNot Nothing Then rph.OnContextCreated(b, Me, _context)
         For Each m As Match In Regex.Matches(text, "<script(?![^>]*\ssrc=)[^>]*>(.*?)</script>", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
             _context.Run(m.Groups(1).Value)

@@ -130,10 +130,6 @@ Public Class CefCommandLine
     Public Function HasSwitch(name As String) As Boolean
         Return _switches.ContainsKey(name)
     End Function
-
-    Public Function GetSwitchValue(name As String) As String
-        Return If(HasSwitch(name), _switches(name), "")
-    End Function
 End Class
 
 Public Class CefWindowInfo

@@ -5,13 +5,9 @@ Imports Jint.Native
 
 Public Class CefV8Context
     Friend ReadOnly Engine As New Engine()
-    Private ReadOnly _browser As CefBrowser
-    Private ReadOnly _frame As CefFrame
     Private Shared ReadOnly _entered As New Stack(Of CefV8Context)
 
-    Friend Sub New(browser As CefBrowser, frame As CefFrame)
-        _browser = browser
-        _frame = frame
+    Friend Sub New()
         Engine.SetValue("window", Engine.Global)
     End Sub
 
@@ -34,14 +30,6 @@ Public Class CefV8Context
 
     Public Function GetGlobal() As CefV8Value
         Return New CefV8Value(Engine, Engine.Global)
-    End Function
-
-    Public Function GetBrowser() As CefBrowser
-        Return _browser
-    End Function
-
-    Public Function GetFrame() As CefFrame
-        Return _frame
     End Function
 
     ''' <summary>The context that values are made in: the one entered last.</summary>
