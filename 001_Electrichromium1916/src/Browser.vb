@@ -30,6 +30,15 @@ Public Class PlumCEFRenderProcessHandler
         _userControl = ctl
     End Sub
 
+    ''' <summary>
+    ''' One render-process handler serves every browser of the process: a call about a browser goes
+    ''' to the control that hosts it.
+    ''' </summary>
+    Private Function handlerFor(ByVal browser As CefBrowser) As IRenderProcessHandler
+        Dim ctl As PlumCEFBrowser = getUserControlByBrowserID(browser.Identifier)
+        Return If(ctl Is Nothing, _IRenderProcessHandler, ctl)
+    End Function
+
     Protected Overrides Sub OnRenderThreadCreated(extraInfo As CefListValue)
         _IRenderProcessHandler.OnRenderThreadCreated(extraInfo)
     End Sub
@@ -39,11 +48,11 @@ Public Class PlumCEFRenderProcessHandler
     End Sub
 
     Protected Overrides Sub OnBrowserCreated(browser As CefBrowser)
-        _IRenderProcessHandler.OnBrowserCreated(browser)
+        handlerFor(browser).OnBrowserCreated(browser)
     End Sub
 
     Protected Overrides Sub OnBrowserDestroyed(browser As CefBrowser)
-        _IRenderProcessHandler.OnBrowserDestroyed(browser)
+        handlerFor(browser).OnBrowserDestroyed(browser)
     End Sub
 
     Protected Overrides Function GetLoadHandler() As CefLoadHandler
@@ -51,15 +60,15 @@ Public Class PlumCEFRenderProcessHandler
     End Function
 
     Protected Overrides Function OnBeforeNavigation(browser As CefBrowser, frame As CefFrame, request As CefRequest, navigation_type As CefNavigationType, isRedirect As Boolean) As Boolean
-        Return _IRenderProcessHandler.OnBeforeNavigation(browser, frame, request, navigation_type, isRedirect)
+        Return handlerFor(browser).OnBeforeNavigation(browser, frame, request, navigation_type, isRedirect)
     End Function
 
     Protected Overrides Sub OnContextCreated(browser As CefBrowser, frame As CefFrame, context As CefV8Context)
-        _IRenderProcessHandler.OnContextCreated(browser, frame, context)
+        handlerFor(browser).OnContextCreated(browser, frame, context)
     End Sub
 
     Protected Overrides Sub OnContextReleased(browser As CefBrowser, frame As CefFrame, context As CefV8Context)
-        _IRenderProcessHandler.OnContextReleased(browser, frame, context)
+        handlerFor(browser).OnContextReleased(browser, frame, context)
     End Sub
 
     ''' <summary>
@@ -130,15 +139,15 @@ Public Class PlumCEFRenderProcessHandler
 
         ' Reached for "execjs", for names this method does not handle, and after any exception
         ' caught above.
-        Return _IRenderProcessHandler.OnProcessMessageReceived(browser, sourceProcess, message)
+        Return handlerFor(browser).OnProcessMessageReceived(browser, sourceProcess, message)
     End Function
 
     Protected Overrides Sub OnUncaughtException(browser As CefBrowser, frame As CefFrame, context As CefV8Context, exception As CefV8Exception, stackTrace As CefV8StackTrace)
-        _IRenderProcessHandler.OnUncaughtException(browser, frame, context, exception, stackTrace)
+        handlerFor(browser).OnUncaughtException(browser, frame, context, exception, stackTrace)
     End Sub
 
     Protected Overrides Sub OnFocusedNodeChanged(browser As CefBrowser, frame As CefFrame, node As CefDomNode)
-        _IRenderProcessHandler.OnFocusedNodeChanged(browser, frame, node)
+        handlerFor(browser).OnFocusedNodeChanged(browser, frame, node)
     End Sub
 End Class
 

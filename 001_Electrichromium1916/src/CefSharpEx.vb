@@ -21,7 +21,7 @@ Public Class CustomSchemeFactory_USER
     End Sub
 
     Protected Overrides Function Create(ByVal browser As CefBrowser, ByVal frame As CefFrame, ByVal schemeName As String, ByVal request As CefRequest) As CefResourceHandler
-        Dim handler As New CustomSchemeHandler_User(_userControl, browser, _scheme, _domain)
+        Dim handler As New CustomSchemeHandler_User(If(getUserControlByBrowserID(browser.Identifier), _userControl), browser, _scheme, _domain)
         Return handler
     End Function
 End Class
@@ -106,8 +106,8 @@ Public Class CustomSchemeHandler_RES
             ssplit = Split(request.Url, "?")
             Dim pgName As String
 
-            pgName = ssplit(0).ToLower.Replace("ha://", "")
-            pgName = pgName.ToLower.Replace("/", "\")
+            pgName = ssplit(0).Substring("ha://".Length)
+            pgName = pgName.Replace("/", "\")
 
             If My.Computer.FileSystem.FileExists(pgName) = True Then
                 _by = My.Computer.FileSystem.ReadAllBytes(pgName)

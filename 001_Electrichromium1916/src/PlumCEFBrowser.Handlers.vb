@@ -19,11 +19,18 @@ Partial Public Class PlumCEFBrowser
 
     Private _url As String = ""
 
+    ''' <summary>
+    ''' The controls of this process that use the runtime: it starts with the first and shuts down
+    ''' with the last.
+    ''' </summary>
+    Private Shared _runtimeUsers As Integer
+
 #Region "Start-up and shutdown"
 
     Protected Overrides Sub OnHandleCreated(e As EventArgs)
         MyBase.OnHandleCreated(e)
-        If DesignMode OrElse _cefclient IsNot Nothing Then Return
+        ' A host that recreates the window while the start-up runs comes back here: it runs once.
+        If DesignMode OrElse _jsCallQueue IsNot Nothing Then Return
 
         _jsCallQueue = New Dictionary(Of String, String)
         _jss = New Web.Script.Serialization.JavaScriptSerializer()
@@ -38,7 +45,8 @@ Partial Public Class PlumCEFBrowser
         _singleProcessMode = settings.SingleProcess
         _multiThreadedMessageLoop = settings.MultiThreadedMessageLoop
 
-        CefRuntime.Initialize(settings, New PlumCEFAppHandler(Me))
+        If _runtimeUsers = 0 Then CefRuntime.Initialize(settings, New PlumCEFAppHandler(Me))
+        _runtimeUsers += 1
         discoverPlugins()
         registerSchemeHandlers()
 
@@ -77,7 +85,8 @@ Partial Public Class PlumCEFBrowser
             closeDownPlugins()
             If _v8Handler IsNot Nothing Then _v8Handler.closeDown()
             If _cefBrowserHost IsNot Nothing Then _cefBrowserHost.CloseBrowser(True)
-            CefRuntime.Shutdown()
+            _runtimeUsers -= 1
+            If _runtimeUsers = 0 Then CefRuntime.Shutdown()
         End If
         MyBase.Dispose(disposing)
     End Sub
@@ -235,11 +244,13 @@ Partial Public Class PlumCEFBrowser
     End Sub
 
     ''' <summary>
-    ''' Writes a PNG of the browser area; a thumbnail is a quarter of its size.
+    ''' Writes a PNG of the browser area as the screen shows it; a thumbnail is a quarter of its size.
     ''' </summary>
     Public Sub saveScreenShot(ByVal fileName As String, ByVal thumbnail As Boolean)
         Using bmp As New Bitmap(Math.Max(1, Width), Math.Max(1, Height))
-            DrawToBitmap(bmp, New Rectangle(0, 0, bmp.Width, bmp.Height))
+            Using g As Graphics = Graphics.FromImage(bmp)
+                g.CopyFromScreen(PointToScreen(Point.Empty), Point.Empty, bmp.Size)
+            End Using
             If thumbnail Then
                 Using t As New Bitmap(bmp, Math.Max(1, bmp.Width \ 4), Math.Max(1, bmp.Height \ 4))
                     t.Save(fileName, ImageFormat.Png)
@@ -409,6 +420,8 @@ Partial Public Class PlumCEFBrowser
             If _documentWidth > Width Then
                 _currentScale = Width / _documentWidth
                 _cefBrowserHost.SetZoomLevel(Math.Log(_currentScale) / Math.Log(1.2))
+            Else
+                _cefBrowserHost.SetZoomLevel(_zoomLevel)
             End If
         End If
 

@@ -12,6 +12,14 @@ Public Class PlumCEFClient
     Dim _loadHandler As PlumCEFLoadHandler
     Dim _displayHandler As PlumCEFDisplayHandler
     Dim _requestHandler As PlumCEFRequestHandler
+    Dim _keyboardHandler As PlumCEFKeyboardHandler
+    Dim _focusHandler As PlumCEFFocusHandler
+    Dim _contextMenuHandler As PlumCEFContextMenuHandler
+    Dim _downloadHandler As PlumCEFDownloadHandler
+    Dim _dialogHandler As PlumCEFDialogHandler
+    Dim _jsDialogHandler As PlumCEFJSDialogHandler
+    Dim _dragHandler As PlumCEFDragHandler
+    Dim _geolocationHandler As PlumCEFGeolocationHandler
 
     Public Sub New(ByVal ctl As PlumCEFBrowser, Optional ByVal devTools As Boolean = False)
         _IPlumCefClient = ctl
@@ -20,6 +28,14 @@ Public Class PlumCEFClient
             _loadHandler = New PlumCEFLoadHandler(ctl)
             _displayHandler = New PlumCEFDisplayHandler(ctl)
             _requestHandler = New PlumCEFRequestHandler(ctl)
+            _keyboardHandler = New PlumCEFKeyboardHandler(ctl)
+            _focusHandler = New PlumCEFFocusHandler(ctl)
+            _contextMenuHandler = New PlumCEFContextMenuHandler(ctl)
+            _downloadHandler = New PlumCEFDownloadHandler(ctl)
+            _dialogHandler = New PlumCEFDialogHandler(ctl)
+            _jsDialogHandler = New PlumCEFJSDialogHandler(ctl)
+            _dragHandler = New PlumCEFDragHandler(ctl)
+            _geolocationHandler = New PlumCEFGeolocationHandler(ctl)
         End If
     End Sub
 
@@ -37,6 +53,38 @@ Public Class PlumCEFClient
 
     Protected Overrides Function GetRequestHandler() As CefRequestHandler
         Return _requestHandler
+    End Function
+
+    Protected Overrides Function GetKeyboardHandler() As CefKeyboardHandler
+        Return _keyboardHandler
+    End Function
+
+    Protected Overrides Function GetFocusHandler() As CefFocusHandler
+        Return _focusHandler
+    End Function
+
+    Protected Overrides Function GetContextMenuHandler() As CefContextMenuHandler
+        Return _contextMenuHandler
+    End Function
+
+    Protected Overrides Function GetDownloadHandler() As CefDownloadHandler
+        Return _downloadHandler
+    End Function
+
+    Protected Overrides Function GetDialogHandler() As CefDialogHandler
+        Return _dialogHandler
+    End Function
+
+    Protected Overrides Function GetJSDialogHandler() As CefJSDialogHandler
+        Return _jsDialogHandler
+    End Function
+
+    Protected Overrides Function GetDragHandler() As CefDragHandler
+        Return _dragHandler
+    End Function
+
+    Protected Overrides Function GetGeolocationHandler() As CefGeolocationHandler
+        Return _geolocationHandler
     End Function
 
     Protected Overrides Function OnProcessMessageReceived(browser As CefBrowser, sourceProcess As CefProcessId, message As CefProcessMessage) As Boolean
@@ -109,6 +157,158 @@ Public Class PlumCEFDisplayHandler
 
     Protected Overrides Sub OnTitleChange(browser As CefBrowser, title As String)
         _IDisplayHandler.OnTitleChange(browser, title)
+    End Sub
+End Class
+
+Public Class PlumCEFKeyboardHandler
+    Inherits CefKeyboardHandler
+
+    Dim _IKeyboardHandler As IKeyboardHandler
+
+    Public Sub New(ByVal ctl As IKeyboardHandler)
+        _IKeyboardHandler = ctl
+    End Sub
+
+    Protected Overrides Function OnPreKeyEvent(browser As CefBrowser, keyEvent As CefKeyEvent, os_event As IntPtr, ByRef isKeyboardShortcut As Boolean) As Boolean
+        Return _IKeyboardHandler.OnPreKeyEvent(browser, keyEvent, os_event, isKeyboardShortcut)
+    End Function
+
+    Protected Overrides Function OnKeyEvent(browser As CefBrowser, keyEvent As CefKeyEvent, osEvent As IntPtr) As Boolean
+        Return _IKeyboardHandler.OnKeyEvent(browser, keyEvent, osEvent)
+    End Function
+End Class
+
+Public Class PlumCEFFocusHandler
+    Inherits CefFocusHandler
+
+    Dim _IFocusHandler As IFocusHandler
+
+    Public Sub New(ByVal ctl As IFocusHandler)
+        _IFocusHandler = ctl
+    End Sub
+
+    Protected Overrides Sub OnTakeFocus(browser As CefBrowser, nextFocus As Boolean)
+        _IFocusHandler.OnTakeFocus(browser, nextFocus)
+    End Sub
+
+    Protected Overrides Function OnSetFocus(browser As CefBrowser, source As CefFocusSource) As Boolean
+        Return _IFocusHandler.OnSetFocus(browser, source)
+    End Function
+
+    Protected Overrides Sub OnGotFocus(browser As CefBrowser)
+        _IFocusHandler.OnGotFocus(browser)
+    End Sub
+End Class
+
+Public Class PlumCEFContextMenuHandler
+    Inherits CefContextMenuHandler
+
+    Dim _IContextMenuHandler As IContextMenuHandler
+
+    Public Sub New(ByVal ctl As PlumCEFBrowser)
+        _IContextMenuHandler = ctl
+    End Sub
+
+    Protected Overrides Sub OnBeforeContextMenu(browser As CefBrowser, frame As CefFrame, state As CefContextMenuParams, model As CefMenuModel)
+        _IContextMenuHandler.OnBeforeContextMenu(browser, frame, state, model)
+    End Sub
+
+    Protected Overrides Function OnContextMenuCommand(browser As CefBrowser, frame As CefFrame, state As CefContextMenuParams, commandId As Integer, eventFlags As CefEventFlags) As Boolean
+        Return _IContextMenuHandler.OnContextMenuCommand(browser, frame, state, commandId, eventFlags)
+    End Function
+
+    Protected Overrides Sub OnContextMenuDismissed(browser As CefBrowser, frame As CefFrame)
+        _IContextMenuHandler.OnContextMenuDismissed(browser, frame)
+    End Sub
+End Class
+
+Public Class PlumCEFDownloadHandler
+    Inherits CefDownloadHandler
+
+    Dim _IDownloadHandler As IDownloadHandler
+
+    Public Sub New(ByVal ctl As PlumCEFBrowser)
+        _IDownloadHandler = ctl
+    End Sub
+
+    Protected Overrides Sub OnBeforeDownload(browser As CefBrowser, downloadItem As CefDownloadItem, suggestedName As String, callback As CefBeforeDownloadCallback)
+        _IDownloadHandler.OnBeforeDownload(browser, downloadItem, suggestedName, callback)
+    End Sub
+
+    Protected Overrides Sub OnDownloadUpdated(browser As CefBrowser, downloadItem As CefDownloadItem, callback As CefDownloadItemCallback)
+        _IDownloadHandler.OnDownloadUpdated(browser, downloadItem, callback)
+    End Sub
+End Class
+
+Public Class PlumCEFDialogHandler
+    Inherits CefDialogHandler
+
+    Dim _IDialogHandler As IDialogHandler
+
+    Public Sub New(ByVal ctl As IDialogHandler)
+        _IDialogHandler = ctl
+    End Sub
+
+    Protected Overrides Function OnFileDialog(browser As CefBrowser, mode As CefFileDialogMode, title As String, defaultFilePath As String, acceptFilters As String, selectedAcceptFilter As String, callback As CefFileDialogCallback) As Boolean
+        Return _IDialogHandler.OnFileDialog(browser, mode, title, defaultFilePath, acceptFilters, selectedAcceptFilter, callback)
+    End Function
+End Class
+
+Public Class PlumCEFJSDialogHandler
+    Inherits CefJSDialogHandler
+
+    Dim _IJSDialog As IJSDialog
+
+    Public Sub New(ByVal ctl As IJSDialog)
+        _IJSDialog = ctl
+    End Sub
+
+    Protected Overrides Function OnJSDialog(browser As CefBrowser, originUrl As String, acceptLang As String, dialogType As CefJSDialogType, message_text As String, default_prompt_text As String, callback As CefJSDialogCallback, ByRef suppress_message As Boolean) As Boolean
+        Return _IJSDialog.OnJSDialog(browser, originUrl, acceptLang, dialogType, message_text, default_prompt_text, callback, suppress_message)
+    End Function
+
+    Protected Overrides Function OnBeforeUnloadDialog(browser As CefBrowser, messageText As String, isReload As Boolean, callback As CefJSDialogCallback) As Boolean
+        Return _IJSDialog.OnBeforeUnloadDialog(browser, messageText, isReload, callback)
+    End Function
+
+    Protected Overrides Sub OnResetDialogState(browser As CefBrowser)
+        _IJSDialog.OnResetDialogState(browser)
+    End Sub
+
+    Protected Overrides Sub OnDialogClosed(browser As CefBrowser)
+        _IJSDialog.OnDialogClosed(browser)
+    End Sub
+End Class
+
+Public Class PlumCEFDragHandler
+    Inherits CefDragHandler
+
+    Dim _IDragHandler As IDragHandler
+
+    Public Sub New(ByVal ctl As IDragHandler)
+        _IDragHandler = ctl
+    End Sub
+
+    Protected Overrides Function OnDragEnter(browser As CefBrowser, dragData As CefDragData, mask As CefDragOperationsMask) As Boolean
+        Return _IDragHandler.OnDragEnter(browser, dragData, mask)
+    End Function
+End Class
+
+Public Class PlumCEFGeolocationHandler
+    Inherits CefGeolocationHandler
+
+    Dim _IGeolocation As IGeolocation
+
+    Public Sub New(ByVal ctl As IGeolocation)
+        _IGeolocation = ctl
+    End Sub
+
+    Protected Overrides Function OnRequestGeolocationPermission(browser As CefBrowser, requestingUrl As String, requestId As Integer, callback As CefGeolocationCallback) As Boolean
+        Return _IGeolocation.OnRequestGeolocationPermission(browser, requestingUrl, requestId, callback)
+    End Function
+
+    Protected Overrides Sub OnCancelGeolocationPermission(browser As CefBrowser, requestingUrl As String, requestId As Integer)
+        _IGeolocation.OnCancelGeolocationPermission(browser, requestingUrl, requestId)
     End Sub
 End Class
 

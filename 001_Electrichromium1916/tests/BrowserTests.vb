@@ -17,6 +17,11 @@ Public Class StartupTests
         h.Dispose()
         Assert.Equal("closed", events.Last())
     End Sub
+
+    <Fact>
+    Public Sub StartsOnceWhenTheHostRecreatesItsWindowWhileStarting()
+        Assert.Equal({"created 1", "closed down"}, PluginTests.RunHost("recreate"))
+    End Sub
 End Class
 
 Public Class NavigationTests
@@ -32,6 +37,7 @@ Public Class NavigationTests
 
             h.Go(server.Url)
             Assert.Equal({"loading True", "start", "address " & server.Url, "title Second & last", "end 200", "loading False"}, h.Log)
+            h.Go(server.Url)
 
             h.Log.Clear()
             h.Browser.GoBack()

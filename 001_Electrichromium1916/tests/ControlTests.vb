@@ -47,7 +47,7 @@ End Class
 
 Public Class PageTests
 
-    Private Shared Function TempPage(html As String) As String
+    Friend Shared Function TempPage(html As String) As String
         Dim p As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".html")
         File.WriteAllText(p, html)
         Return New Uri(p).AbsoluteUri
@@ -65,15 +65,28 @@ Public Class PageTests
     End Sub
 
     <Fact>
-    Public Sub ScreenShotWritesAPngOfTheBrowserAndASmallerThumbnail()
-        Using h As New Host()
+    Public Sub ScreenShotWritesAPngOfTheBrowserAsShownAndASmallerThumbnail()
+        Using h As New Host(Sub(b) b.BackColor = Color.Red)
             Dim full As String = Path.GetTempFileName(), thumb As String = Path.GetTempFileName()
+            h.Form.Refresh()
             h.Browser.saveScreenShot(full, False)
             h.Browser.saveScreenShot(thumb, True)
             Using a As New Bitmap(full), b As New Bitmap(thumb)
+                Assert.Equal(h.View.BackColor.ToArgb(), a.GetPixel(a.Width \ 2, a.Height \ 2).ToArgb())
                 Assert.Equal(h.Browser.Size, a.Size)
                 Assert.Equal(New Size(h.Browser.Width \ 4, h.Browser.Height \ 4), b.Size)
             End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub HaPagesAreReadFromDiskKeepingTheCaseOfTheirPath()
+        Dim folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"), "Pages")
+        Directory.CreateDirectory(folder)
+        File.WriteAllText(Path.Combine(folder, "One.html"), "<title>one from disk</title>")
+        Using h As New Host()
+            h.Go("ha://" & Path.Combine(folder, "One.html"))
+            Assert.Contains("title one from disk", h.Log)
         End Using
     End Sub
 
@@ -162,14 +175,19 @@ End Class
 
 Public Class PluginTests
 
-    <Fact>
-    Public Sub APluginInTheExtFolderIsReachedByHostCallsSchemesAndClicks()
+    ''' <summary>Runs this test program as a host program of its own (PluginHost) and gives its output lines.</summary>
+    Friend Shared Function RunHost(Optional args As String = "") As IEnumerable(Of String)
         Dim exe As String = New Uri(GetType(PluginTests).Assembly.CodeBase).LocalPath
-        Dim p As New Process With {.StartInfo = New ProcessStartInfo("mono", """" & exe & """") With {.UseShellExecute = False, .RedirectStandardOutput = True}}
+        Dim p As New Process With {.StartInfo = New ProcessStartInfo("mono", """" & exe & """ " & args) With {.UseShellExecute = False, .RedirectStandardOutput = True}}
         p.Start()
         Dim output As Threading.Tasks.Task(Of String) = p.StandardOutput.ReadToEndAsync()
         If Not output.Wait(60000) Then p.Kill()
-        Assert.Equal({"echo hi", "title sample hello", "clicked ""link1""", "closed down"}, output.Result.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(l) l.Trim()))
+        Return output.Result.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(l) l.Trim())
+    End Function
+
+    <Fact>
+    Public Sub APluginInTheExtFolderIsReachedByHostCallsSchemesAndClicks()
+        Assert.Equal({"echo hi", "title sample hello", "clicked ""link1""", "closed down"}, RunHost())
     End Sub
 End Class
 
@@ -191,6 +209,11 @@ Public Class SettingsTests
             Assert.True(touch)
             Assert.Equal(1.5, host.GetZoomLevel())
             h.Browser.zoomLevel = 0.5
+            Assert.Equal(0.5, host.GetZoomLevel())
+            h.Browser.shrinkToFit = True
+            h.Go(PageTests.TempPage("<script>var document = {documentElement: {scrollWidth: 4000}};</script>"))
+            Assert.True(host.GetZoomLevel() < -5)
+            h.Go(PageTests.TempPage("<p>fits</p>"))
             Assert.Equal(0.5, host.GetZoomLevel())
             h.Form.Width += 60
             h.Browser.RefreshWindowDimensions()

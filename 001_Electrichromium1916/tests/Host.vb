@@ -33,6 +33,18 @@ Public Class Host
         Assert.True(WaitFor(Function() Log.Contains("loading False") AndAlso Log.Exists(Function(l) l.StartsWith("end") OrElse l.StartsWith("error"))), "no load finished for " & url)
     End Sub
 
+    ''' <summary>The browser's own window.</summary>
+    Public ReadOnly Property View As Control
+        Get
+            Return Control.FromHandle(Browser.renderWindowHandle)
+        End Get
+    End Property
+
+    ''' <summary>Does to the browser's window what the user does: a key, a click, focus.</summary>
+    Public Sub UserDoes(onEvent As String, e As EventArgs)
+        View.GetType().GetMethod(onEvent, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(View, {e})
+    End Sub
+
     Public Shared Function WaitFor(condition As Func(Of Boolean), Optional ms As Integer = 10000) As Boolean
         Dim t As Integer = Environment.TickCount
         Do Until condition()

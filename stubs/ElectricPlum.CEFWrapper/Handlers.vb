@@ -89,6 +89,38 @@ Public MustInherit Class CefClient
         Return Nothing
     End Function
 
+    Protected Friend Overridable Function GetKeyboardHandler() As CefKeyboardHandler
+        Return Nothing
+    End Function
+
+    Protected Friend Overridable Function GetFocusHandler() As CefFocusHandler
+        Return Nothing
+    End Function
+
+    Protected Friend Overridable Function GetContextMenuHandler() As CefContextMenuHandler
+        Return Nothing
+    End Function
+
+    Protected Friend Overridable Function GetDownloadHandler() As CefDownloadHandler
+        Return Nothing
+    End Function
+
+    Protected Friend Overridable Function GetDialogHandler() As CefDialogHandler
+        Return Nothing
+    End Function
+
+    Protected Friend Overridable Function GetJSDialogHandler() As CefJSDialogHandler
+        Return Nothing
+    End Function
+
+    Protected Friend Overridable Function GetDragHandler() As CefDragHandler
+        Return Nothing
+    End Function
+
+    Protected Friend Overridable Function GetGeolocationHandler() As CefGeolocationHandler
+        Return Nothing
+    End Function
+
     Protected Friend Overridable Function OnProcessMessageReceived(browser As CefBrowser, sourceProcess As CefProcessId, message As CefProcessMessage) As Boolean
         Return False
     End Function
@@ -179,6 +211,85 @@ Public MustInherit Class CefRequestHandler
     Protected Friend Overridable Function GetResourceHandler(browser As CefBrowser, frame As CefFrame, request As CefRequest) As CefResourceHandler
         Return Nothing
     End Function
+End Class
+
+Public MustInherit Class CefKeyboardHandler
+    Protected Friend Overridable Function OnPreKeyEvent(browser As CefBrowser, keyEvent As CefKeyEvent, os_event As IntPtr, ByRef isKeyboardShortcut As Boolean) As Boolean
+        Return False
+    End Function
+
+    Protected Friend Overridable Function OnKeyEvent(browser As CefBrowser, keyEvent As CefKeyEvent, osEvent As IntPtr) As Boolean
+        Return False
+    End Function
+End Class
+
+Public MustInherit Class CefFocusHandler
+    Protected Friend Overridable Sub OnTakeFocus(browser As CefBrowser, nextFocus As Boolean)
+    End Sub
+
+    Protected Friend Overridable Function OnSetFocus(browser As CefBrowser, source As CefFocusSource) As Boolean
+        Return False
+    End Function
+
+    Protected Friend Overridable Sub OnGotFocus(browser As CefBrowser)
+    End Sub
+End Class
+
+Public MustInherit Class CefContextMenuHandler
+    Protected Friend Overridable Sub OnBeforeContextMenu(browser As CefBrowser, frame As CefFrame, state As CefContextMenuParams, model As CefMenuModel)
+    End Sub
+
+    Protected Friend Overridable Function OnContextMenuCommand(browser As CefBrowser, frame As CefFrame, state As CefContextMenuParams, commandId As Integer, eventFlags As CefEventFlags) As Boolean
+        Return False
+    End Function
+
+    Protected Friend Overridable Sub OnContextMenuDismissed(browser As CefBrowser, frame As CefFrame)
+    End Sub
+End Class
+
+Public MustInherit Class CefDownloadHandler
+    Protected Friend Overridable Sub OnBeforeDownload(browser As CefBrowser, downloadItem As CefDownloadItem, suggestedName As String, callback As CefBeforeDownloadCallback)
+    End Sub
+
+    Protected Friend Overridable Sub OnDownloadUpdated(browser As CefBrowser, downloadItem As CefDownloadItem, callback As CefDownloadItemCallback)
+    End Sub
+End Class
+
+Public MustInherit Class CefDialogHandler
+    Protected Friend Overridable Function OnFileDialog(browser As CefBrowser, mode As CefFileDialogMode, title As String, defaultFilePath As String, acceptFilters As String, selectedAcceptFilter As String, callback As CefFileDialogCallback) As Boolean
+        Return False
+    End Function
+End Class
+
+Public MustInherit Class CefJSDialogHandler
+    Protected Friend Overridable Function OnJSDialog(browser As CefBrowser, originUrl As String, acceptLang As String, dialogType As CefJSDialogType, message_text As String, default_prompt_text As String, callback As CefJSDialogCallback, ByRef suppress_message As Boolean) As Boolean
+        Return False
+    End Function
+
+    Protected Friend Overridable Function OnBeforeUnloadDialog(browser As CefBrowser, messageText As String, isReload As Boolean, callback As CefJSDialogCallback) As Boolean
+        Return False
+    End Function
+
+    Protected Friend Overridable Sub OnResetDialogState(browser As CefBrowser)
+    End Sub
+
+    Protected Friend Overridable Sub OnDialogClosed(browser As CefBrowser)
+    End Sub
+End Class
+
+Public MustInherit Class CefDragHandler
+    Protected Friend Overridable Function OnDragEnter(browser As CefBrowser, dragData As CefDragData, mask As CefDragOperationsMask) As Boolean
+        Return False
+    End Function
+End Class
+
+Public MustInherit Class CefGeolocationHandler
+    Protected Friend Overridable Function OnRequestGeolocationPermission(browser As CefBrowser, requestingUrl As String, requestId As Integer, callback As CefGeolocationCallback) As Boolean
+        Return False
+    End Function
+
+    Protected Friend Overridable Sub OnCancelGeolocationPermission(browser As CefBrowser, requestingUrl As String, requestId As Integer)
+    End Sub
 End Class
 
 Public MustInherit Class CefResourceHandler

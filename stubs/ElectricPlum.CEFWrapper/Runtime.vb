@@ -1,6 +1,7 @@
 ' Plain stand-in for ElectricPlum.CEFWrapper (see Types.vb): the runtime, its browsers and frames.
 ' Pages are fetched for real (registered schemes through their factories, file:// from disk,
 ' http:// over the network) and their inline scripts run in Jint, one engine per frame, with no DOM.
+' What the user does in a browser's window (keys, focus, right-click) goes to the client's handlers.
 Imports System.IO
 Imports System.Net
 Imports System.Text.RegularExpressions
@@ -100,6 +101,10 @@ Public Class CefBrowser
         If CanGoForward Then _frame.Navigate(History(HistoryIndex + 1), 1)
     End Sub
 
+    Friend Sub Reload()
+        If HistoryIndex >= 0 Then _frame.Navigate(History(HistoryIndex), 0)
+    End Sub
+
     ''' <summary>Both processes live in this one: a message goes straight to the other side's handler.</summary>
     Public Function SendProcessMessage(target As CefProcessId, message As CefProcessMessage) As Boolean
         If target = CefProcessId.Renderer Then
@@ -124,7 +129,7 @@ Public Class CefBrowserHost
     Friend View As Control
     Private _devTools As CefBrowser
     Private _zoomLevel As Double
-    Private _closed As Boolean
+    Friend Closed As Boolean
 
     Friend Sub New(browser As CefBrowser)
         _browser = browser
@@ -144,7 +149,7 @@ Public Class CefBrowserHost
             host.View = f
             f.Show(Control.FromHandle(windowInfo.ParentHandle))
         Else
-            host.View = New Control With {.BackColor = Drawing.Color.White, .Bounds = windowInfo.Bounds}
+            host.View = New BrowserView(b) With {.Bounds = windowInfo.Bounds}
             Dim parent As Control = Control.FromHandle(windowInfo.ParentHandle)
             If parent IsNot Nothing Then parent.Controls.Add(host.View)
         End If
@@ -161,8 +166,8 @@ Public Class CefBrowserHost
     End Function
 
     Public Sub CloseBrowser(forceClose As Boolean)
-        If _closed Then Return
-        _closed = True
+        If Closed Then Return
+        Closed = True
         CloseDevTools()
         Dim ls As CefLifeSpanHandler = _browser.Client.GetLifeSpanHandler()
         If ls IsNot Nothing Then
@@ -275,6 +280,8 @@ Public Class CefFrame
 
         If move.HasValue Then
             b.HistoryIndex += move.Value
+        ElseIf b.HistoryIndex >= 0 AndAlso b.History(b.HistoryIndex) = url Then
+            ' the address the current entry holds, loaded again, replaces that entry
         Else
             If b.HistoryIndex < b.History.Count - 1 Then b.History.RemoveRange(b.HistoryIndex + 1, b.History.Count - b.HistoryIndex - 1)
             b.History.Add(url)
@@ -288,6 +295,10 @@ Public Class CefFrame
 
         If rph IsNot Nothing Then rph.OnContextReleased(b, Me, _context)
         _context = New CefV8Context()
+        For Each type As CefJSDialogType In {CefJSDialogType.Alert, CefJSDialogType.Confirm, CefJSDialogType.Prompt}
+            Dim dialogType As CefJSDialogType = type
+            _context.Engine.SetValue(dialogType.ToString().ToLower(), New Func(Of String, String, Object)(Function(message, defaultText) Dialog(dialogType, message, defaultText)))
+        Next
         If rph IsNot Nothing Then rph.OnContextCreated(b, Me, _context)
         For Each m As Match In Regex.Matches(text, "<script(?![^>]*\ssrc=)[^>]*>(.*?)</script>", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
             _context.Run(m.Groups(1).Value)
@@ -301,6 +312,27 @@ Public Class CefFrame
             lh.OnLoadingStateChange(b, False, b.CanGoBack, b.CanGoForward)
         End If
     End Sub
+
+    ''' <summary>
+    ''' A page's alert, confirm or prompt: the client's handler answers through the callback, and the
+    ''' script waits for it; unhandled or suppressed, the dialog is dismissed.
+    ''' </summary>
+    Private Function Dialog(type As CefJSDialogType, message As String, defaultText As String) As Object
+        Dim jh As CefJSDialogHandler = _browser.Client.GetJSDialogHandler()
+        Dim callback As New CefJSDialogCallback
+        Dim suppress As Boolean = False
+        If jh IsNot Nothing AndAlso jh.OnJSDialog(_browser, Url, "", type, If(message, ""), If(defaultText, ""), callback, suppress) AndAlso Not suppress Then
+            Do Until callback.Answered OrElse _browser.GetHost().Closed
+                Application.DoEvents()
+                Thread.Sleep(5)
+            Loop
+        End If
+        Select Case type
+            Case CefJSDialogType.Confirm : Return callback.Success
+            Case CefJSDialogType.Prompt : Return If(callback.Success, callback.UserInput, Nothing)
+        End Select
+        Return Nothing
+    End Function
 
     ''' <summary>Asks the request handler, then reads the resource: a registered scheme, a file or an http(s) page.</summary>
     Private Function Fetch(request As CefRequest, rh As CefRequestHandler, ByRef status As Integer) As String
@@ -375,7 +407,8 @@ Public Class CefFrame
         Catch ex As WebException When ex.Response IsNot Nothing
             resp = CType(ex.Response, HttpWebResponse)
         Catch ex As WebException
-            Throw New CefLoadException(If(ex.Status = WebExceptionStatus.NameResolutionFailure, CefErrorCode.NameNotResolved, CefErrorCode.ConnectionRefused), "ERR_CONNECTION_REFUSED")
+            If ex.Status = WebExceptionStatus.NameResolutionFailure Then Throw New CefLoadException(CefErrorCode.NameNotResolved, "ERR_NAME_NOT_RESOLVED")
+            Throw New CefLoadException(CefErrorCode.ConnectionRefused, "ERR_CONNECTION_REFUSED")
         End Try
         Using resp
             status = CInt(resp.StatusCode)
@@ -388,11 +421,128 @@ Public Class CefFrame
                     Return ReadHttp(request, rh, status, callback)
                 End If
             End If
+            Dim disposition As String = resp.Headers("Content-Disposition")
+            If disposition IsNot Nothing AndAlso disposition.Trim().StartsWith("attachment", StringComparison.OrdinalIgnoreCase) Then
+                Download(resp, disposition)
+                Throw New CefLoadException(CefErrorCode.Aborted, "ERR_ABORTED")
+            End If
             Using r As New StreamReader(resp.GetResponseStream())
                 Return r.ReadToEnd()
             End Using
         End Using
     End Function
+
+    ''' <summary>
+    ''' A response that is an attachment goes to the download handler, which says where it is written
+    ''' (blank: the suggested name in the temporary folder); each piece written is reported.
+    ''' </summary>
+    Private Sub Download(resp As HttpWebResponse, disposition As String)
+        Dim dh As CefDownloadHandler = _browser.Client.GetDownloadHandler()
+        If dh Is Nothing Then Return
+        Dim name As Match = Regex.Match(disposition, "filename\s*=\s*""?([^"";]+)", RegexOptions.IgnoreCase)
+        Dim suggested As String = If(name.Success, Path.GetFileName(name.Groups(1).Value.Trim()), Path.GetFileName(resp.ResponseUri.LocalPath))
+        Dim item As New CefDownloadItem
+        Dim before As New CefBeforeDownloadCallback
+        dh.OnBeforeDownload(_browser, item, suggested, before)
+        If before.Path Is Nothing Then Return
+        Dim target As String = If(before.Path = "", Path.Combine(Path.GetTempPath(), suggested), before.Path)
+        Dim callback As New CefDownloadItemCallback
+        Using input As Stream = resp.GetResponseStream(), output As New FileStream(target, FileMode.Create)
+            Dim buffer(65535) As Byte
+            Do
+                Dim n As Integer = input.Read(buffer, 0, buffer.Length)
+                If n <= 0 Then Exit Do
+                output.Write(buffer, 0, n)
+                item.ReceivedBytes += n
+                dh.OnDownloadUpdated(_browser, item, callback)
+            Loop Until callback.Cancelled
+        End Using
+        If callback.Cancelled Then
+            File.Delete(target)
+        Else
+            item.IsComplete = True
+            dh.OnDownloadUpdated(_browser, item, callback)
+        End If
+    End Sub
+End Class
+
+''' <summary>
+''' A browser's window: a key pressed in it goes to the keyboard handler (OnPreKeyEvent, then
+''' OnKeyEvent when not handled; the page has no element that takes focus, so Tab leaves it), focus
+''' to the focus handler, and a right-click to the context menu handler with the runtime's menu.
+''' </summary>
+Friend Class BrowserView
+    Inherits Control
+
+    Private Const MENU_ID_BACK As Integer = 100
+    Private Const MENU_ID_FORWARD As Integer = 101
+    Private Const MENU_ID_RELOAD As Integer = 102
+    Private ReadOnly _browser As CefBrowser
+    Friend ShownMenu As ContextMenuStrip
+
+    Friend Sub New(browser As CefBrowser)
+        _browser = browser
+        BackColor = Drawing.Color.White
+    End Sub
+
+    Protected Overrides Function IsInputKey(keyData As Keys) As Boolean
+        Return True
+    End Function
+
+    Protected Overrides Sub OnKeyDown(e As KeyEventArgs)
+        MyBase.OnKeyDown(e)
+        Dim kh As CefKeyboardHandler = _browser.Client.GetKeyboardHandler()
+        Dim ev As New CefKeyEvent With {.WindowsKeyCode = CInt(e.KeyCode), .Modifiers = If(e.Shift, CefEventFlags.ShiftDown, 0) Or If(e.Control, CefEventFlags.ControlDown, 0) Or If(e.Alt, CefEventFlags.AltDown, 0)}
+        Dim isKeyboardShortcut As Boolean = False
+        e.Handled = True
+        If kh IsNot Nothing AndAlso (kh.OnPreKeyEvent(_browser, ev, IntPtr.Zero, isKeyboardShortcut) OrElse kh.OnKeyEvent(_browser, ev, IntPtr.Zero)) Then Return
+        Dim fh As CefFocusHandler = _browser.Client.GetFocusHandler()
+        If e.KeyCode = Keys.Tab AndAlso fh IsNot Nothing Then fh.OnTakeFocus(_browser, Not e.Shift)
+    End Sub
+
+    Protected Overrides Sub OnMouseDown(e As MouseEventArgs)
+        MyBase.OnMouseDown(e)
+        Focus()
+    End Sub
+
+    Protected Overrides Sub OnGotFocus(e As EventArgs)
+        MyBase.OnGotFocus(e)
+        Dim fh As CefFocusHandler = _browser.Client.GetFocusHandler()
+        If fh IsNot Nothing AndAlso Not fh.OnSetFocus(_browser, CefFocusSource.System) Then fh.OnGotFocus(_browser)
+    End Sub
+
+    Protected Overrides Sub OnMouseUp(e As MouseEventArgs)
+        MyBase.OnMouseUp(e)
+        If e.Button <> MouseButtons.Right Then Return
+        Dim cmh As CefContextMenuHandler = _browser.Client.GetContextMenuHandler()
+        Dim frame As CefFrame = _browser.GetMainFrame()
+        Dim state As New CefContextMenuParams(e.X, e.Y)
+        Dim model As New CefMenuModel
+        model.Items.Add(New KeyValuePair(Of Integer, String)(MENU_ID_BACK, "Back"))
+        model.Items.Add(New KeyValuePair(Of Integer, String)(MENU_ID_FORWARD, "Forward"))
+        model.Items.Add(New KeyValuePair(Of Integer, String)(MENU_ID_RELOAD, "Reload"))
+        If cmh IsNot Nothing Then cmh.OnBeforeContextMenu(_browser, frame, state, model)
+        If model.Count = 0 Then Return
+        Dim menu As New ContextMenuStrip
+        ShownMenu = menu
+        For Each item As KeyValuePair(Of Integer, String) In model.Items
+            Dim id As Integer = item.Key
+            menu.Items.Add(item.Value, Nothing, Sub()
+                                                    If cmh IsNot Nothing AndAlso cmh.OnContextMenuCommand(_browser, frame, state, id, CefEventFlags.None) Then Return
+                                                    Select Case id
+                                                        Case MENU_ID_BACK : _browser.GoBack()
+                                                        Case MENU_ID_FORWARD : _browser.GoForward()
+                                                        Case MENU_ID_RELOAD : _browser.Reload()
+                                                    End Select
+                                                End Sub)
+        Next
+        ' the menu closes before its item's Click: the dismissal follows the command
+        AddHandler menu.Closed, Sub() BeginInvoke(New MethodInvoker(Sub()
+                                                                        ShownMenu = Nothing
+                                                                        If cmh IsNot Nothing Then cmh.OnContextMenuDismissed(_browser, frame)
+                                                                    End Sub))
+        menu.Show(Me, e.Location)
+    End Sub
 End Class
 
 Friend Class CefLoadException

@@ -46,6 +46,8 @@ End Enum
 
 Public Enum CefJSDialogType
     Alert = 0
+    Confirm = 1
+    Prompt = 2
 End Enum
 
 Public Enum CefFileDialogMode
@@ -54,10 +56,14 @@ End Enum
 
 Public Enum CefEventFlags
     None = 0
+    ShiftDown = 2
+    ControlDown = 4
+    AltDown = 8
 End Enum
 
 Public Enum CefFocusSource
     Navigation = 0
+    System = 1
 End Enum
 
 Public Enum CefDragOperationsMask
@@ -75,23 +81,9 @@ Public Class CefResourceBundleHandler
 End Class
 Public Class CefSchemeRegistrar
 End Class
-Public Class CefJSDialogCallback
-End Class
 Public Class CefFileDialogCallback
 End Class
-Public Class CefContextMenuParams
-End Class
-Public Class CefMenuModel
-End Class
 Public Class CefGeolocationCallback
-End Class
-Public Class CefKeyEvent
-End Class
-Public Class CefDownloadItem
-End Class
-Public Class CefBeforeDownloadCallback
-End Class
-Public Class CefDownloadItemCallback
 End Class
 Public Class CefDragData
 End Class
@@ -250,5 +242,74 @@ Public Class CefAuthCallback
 
     Public Sub Cancel()
         Answered = False
+    End Sub
+End Class
+
+''' <summary>A key pressed in the browser's window: its Windows key code and the modifier keys held.</summary>
+Public Class CefKeyEvent
+    Public Property WindowsKeyCode As Integer
+    Public Property Modifiers As CefEventFlags
+End Class
+
+''' <summary>Where a context menu was asked for, in the browser window's coordinates.</summary>
+Public Class CefContextMenuParams
+    Public ReadOnly Property XCoord As Integer
+    Public ReadOnly Property YCoord As Integer
+
+    Friend Sub New(x As Integer, y As Integer)
+        XCoord = x
+        YCoord = y
+    End Sub
+End Class
+
+''' <summary>The items of a context menu, as command identifiers and labels.</summary>
+Public Class CefMenuModel
+    Friend ReadOnly Items As New List(Of KeyValuePair(Of Integer, String))
+
+    Public ReadOnly Property Count As Integer
+        Get
+            Return Items.Count
+        End Get
+    End Property
+
+    Public Function Clear() As Boolean
+        Items.Clear()
+        Return True
+    End Function
+End Class
+
+''' <summary>Carries the answer to a page's alert, confirm or prompt back to the script.</summary>
+Public Class CefJSDialogCallback
+    Friend Answered As Boolean
+    Friend Success As Boolean
+    Friend UserInput As String
+
+    Public Sub [Continue](success As Boolean, userInput As String)
+        Me.Success = success
+        Me.UserInput = userInput
+        Answered = True
+    End Sub
+End Class
+
+''' <summary>A file being downloaded: how far it has come.</summary>
+Public Class CefDownloadItem
+    Public Property ReceivedBytes As Long
+    Public Property IsComplete As Boolean
+End Class
+
+''' <summary>Says where a download is written; a download never continued is not written.</summary>
+Public Class CefBeforeDownloadCallback
+    Friend Path As String
+
+    Public Sub [Continue](downloadPath As String, showDialog As Boolean)
+        Path = downloadPath
+    End Sub
+End Class
+
+Public Class CefDownloadItemCallback
+    Friend Cancelled As Boolean
+
+    Public Sub Cancel()
+        Cancelled = True
     End Sub
 End Class
