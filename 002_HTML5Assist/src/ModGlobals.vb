@@ -11,7 +11,10 @@ Module ModGlobals
     Public applicationMode As PublicEnums.AppMode = PublicEnums.AppMode.appMode_ProjectAdmin
     Public simulatorPID As Integer = 0
     Public gProjectGUID As String = ""
-    Public gForceDeviceID As Integer = 0
+    ''' <summary>
+    ''' The device of /DEVICE=; -1 when none was given (0 is the resizable desktop browser).
+    ''' </summary>
+    Public gForceDeviceID As Integer = -1
     Public gForceURL As String = ""
 
     ''' <summary>

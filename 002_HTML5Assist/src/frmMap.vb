@@ -19,6 +19,10 @@ Public Class frmMap
         Me.Close()
     End Sub
 
+    Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
+        Me.Close()
+    End Sub
+
     Private Sub frmMap_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         parentSimulator.mapUIClose()
     End Sub

@@ -26,6 +26,7 @@ Partial Public Class test
         If applicationMode = PublicEnums.AppMode.appMode_IDE Then
             settings.SingleProcess = False '(stops making new instances)
             If _thisProject Is Nothing AndAlso gProjectGUID = "" Then
+                gProjectGUID = "3F32DD01-4B6F-45BA-B8CD-34D56FE9EB5A" ' the ad-hoc instance, as /BLANK
             End If
             If _thisProject Is Nothing Then
                 If Not loadProject() Then

@@ -718,7 +718,7 @@ Partial Public Class test
     ''' A process launched with a forced device id or URL is a secondary instance.
     ''' </summary>
     Private Function isMainInstance() As Boolean
-        If gForceDeviceID <> 0 OrElse gForceURL.Length > 0 Then
+        If gForceDeviceID <> -1 OrElse gForceURL.Length > 0 Then
             Return False
         Else
             Return True

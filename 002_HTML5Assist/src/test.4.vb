@@ -768,11 +768,11 @@ Partial Public Class test
                     End If
                 End If
 
-                ' The URL arrives lowercased, because the whole command was lowercased. The
+                ' The address keeps its case: only the command is matched without case. The
                 ' suppress flag keeps this navigation from being broadcast again, which would
                 ' bounce between instances.
                 If (command.Contains("|nav|")) Then
-                    Dim che As String = command.Replace("|nav|", "")
+                    Dim che As String = a(1).Replace("|nav|", "")
                     If (che <> PlumCEFBrowser1.url) Then
                         _supressBroadcastingNavigateMessage = True
                         doNav(che)

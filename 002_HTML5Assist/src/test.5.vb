@@ -50,7 +50,7 @@ Partial Public Class test
         End If
 
         _browserChromeStyle = CType(Val(dataAccess.getProjectPref(_thisProject.guid, "chrome", BrowserChromeStyles.chrome_All)), BrowserChromeStyles)
-        If gForceDeviceID <> 0 Then
+        If gForceDeviceID <> -1 Then
             doLoadDevice(gForceDeviceID, Nothing, False)
         Else
             doLoadDevice(CInt(Val(dataAccess.getProjectPref(_thisProject.guid, "activeDevice", "0"))), Nothing, False)
@@ -59,8 +59,11 @@ Partial Public Class test
         Me.BeginInvoke(New InstallFileSystemWatchersDelegate(AddressOf installFileSystemWatchers))
         Timer2.Enabled = True
 
+        Dim mostRecent As String = dataAccess.getProjectPref(_thisProject.guid, "mostRecentPage", "")
         If gForceURL.Length > 0 Then
             doNav(gForceURL)
+        ElseIf mostRecent.Length > 0 AndAlso dataAccess.getProjectPref(_thisProject.guid, "openMostRecent", "1") = "1" Then
+            doNav(mostRecent)
         Else
             reloadStartPage()
         End If
@@ -123,11 +126,12 @@ Partial Public Class test
 #Region "Window"
 
     ''' <summary>
-    ''' Keeps the window's centre where it was after a change of size.
+    ''' Keeps the window's centre where it was after a change of size, inside the screen's working area.
     ''' </summary>
     Private Sub anchorPositionAfterDimensionChange(ByVal prevWidth As Integer, ByVal prevHeight As Integer)
-        Me.Left += (prevWidth - Me.Width) \ 2
-        Me.Top += (prevHeight - Me.Height) \ 2
+        Dim area As Rectangle = Screen.FromControl(Me).WorkingArea
+        Me.Left = Math.Max(area.Left, Math.Min(Me.Left + (prevWidth - Me.Width) \ 2, area.Right - Me.Width))
+        Me.Top = Math.Max(area.Top, Math.Min(Me.Top + (prevHeight - Me.Height) \ 2, area.Bottom - Me.Height))
     End Sub
 
     Private Sub test_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
@@ -224,6 +228,7 @@ Partial Public Class test
     Private Sub PlumCEFBrowser1_OnCEFAddressChange(ByVal browser As CefBrowser, ByVal frame As CefFrame, ByVal url As String) Handles PlumCEFBrowser1.OnCEFAddressChange
         TextBox1.Text = url
         If applicationMode <> AppMode.appMode_IDE Then Exit Sub
+        If isMainInstance() AndAlso Not url.StartsWith("res://") Then dataAccess.setProjectPref(_thisProject.guid, "mostRecentPage", url)
         If _supressBroadcastingNavigateMessage Then
             _supressBroadcastingNavigateMessage = False
         Else
@@ -232,12 +237,69 @@ Partial Public Class test
     End Sub
 
     Private Sub PlumCEFBrowser1_OnCEFLoadEnd(ByVal browser As CefBrowser, ByVal frame As CefFrame, ByVal httpStatusCode As Integer) Handles PlumCEFBrowser1.OnCEFLoadEnd
+        If Not _completedAPageLoad AndAlso _thisProject IsNot Nothing AndAlso dataAccess.getProjectPref(_thisProject.guid, "autoOpenDevTools", "0") = "1" Then doShowDevTools()
         _completedAPageLoad = True
         If applicationMode = AppMode.appMode_ProjectAdmin Then
             loadProjectList(False)
         Else
             updateLabelCaptions()
         End If
+    End Sub
+
+    ''' <summary>
+    ''' The project's runtime settings become the runtime's switches.
+    ''' </summary>
+    Private Sub PlumCEFBrowser1_OnCEFBeforeCommandLineProcessing(ByVal processType As String, ByVal commandLine As CefCommandLine) Handles PlumCEFBrowser1.OnCEFBeforeCommandLineProcessing
+        If _thisProject Is Nothing Then Exit Sub
+        If dataAccess.getProjectPref(_thisProject.guid, "gpu", "1") = "0" Then commandLine.AppendSwitch("disable-gpu")
+        If dataAccess.getProjectPref(_thisProject.guid, "accelCanvas", "1") = "0" Then commandLine.AppendSwitch("disable-accelerated-2d-canvas")
+        commandLine.AppendSwitch(If(dataAccess.getProjectPref(_thisProject.guid, "smoothScrolling", "1") = "1", "enable-smooth-scrolling", "disable-smooth-scrolling"))
+        If dataAccess.getProjectPref(_thisProject.guid, "webAudio", "1") = "0" Then commandLine.AppendSwitch("disable-webaudio")
+        If dataAccess.getProjectPref(_thisProject.guid, "compactScrollbar", "1") = "1" Then commandLine.AppendSwitch("enable-overlay-scrollbar")
+    End Sub
+
+    ''' <summary>
+    ''' A right-click on the page opens the simulator's menu at the point clicked, in place of the
+    ''' runtime's own.
+    ''' </summary>
+    Private Sub PlumCEFBrowser1_OnCEFBeforeContextMenu(ByVal browser As CefBrowser, ByVal frame As CefFrame, ByVal state As CefContextMenuParams, ByVal model As CefMenuModel) Handles PlumCEFBrowser1.OnCEFBeforeContextMenu
+        If applicationMode <> AppMode.appMode_IDE Then Exit Sub
+        _model = model
+        _model.Clear()
+        doShowContextMenu(PlumCEFBrowser1, state.XCoord, state.YCoord)
+    End Sub
+
+    ''' <summary>
+    ''' A key pressed in the page: each shortcut the simulator's menu shows runs its item's handler;
+    ''' any other key goes on to the page.
+    ''' </summary>
+    Private Sub PlumCEFBrowser1_OnCEFPreKeyEvent(ByVal browser As CefBrowser, ByVal keyEvent As CefKeyEvent, ByVal osEvent As IntPtr, ByRef isKeyboardShortcut As Boolean, ByRef handled As Boolean) Handles PlumCEFBrowser1.OnCEFPreKeyEvent
+        If applicationMode <> AppMode.appMode_IDE Then Exit Sub
+        Dim key As Keys = CType(keyEvent.WindowsKeyCode, Keys)
+        If (keyEvent.Modifiers And CefEventFlags.ShiftDown) <> 0 Then key = key Or Keys.Shift
+        If (keyEvent.Modifiers And CefEventFlags.ControlDown) <> 0 Then key = key Or Keys.Control
+        If (keyEvent.Modifiers And CefEventFlags.AltDown) <> 0 Then key = key Or Keys.Alt
+        handled = True
+        Select Case key
+            Case Keys.Alt Or Keys.D : ToolStripMenuItem1_Click(ToolStripMenuItem1, EventArgs.Empty)
+            Case Keys.Back : mnuBack_Click(mnuBack, EventArgs.Empty)
+            Case Keys.Shift Or Keys.Back : mnuForward_Click(mnuForward, EventArgs.Empty)
+            Case Keys.F5 : mnuReload_Click(mnuReload, EventArgs.Empty)
+            Case Keys.Control Or Keys.Shift Or Keys.F5 : ToolStripMenuItem7_Click(ToolStripMenuItem7, EventArgs.Empty)
+            Case Keys.Control Or Keys.P : mnuPrint_Click(mnuPrint, EventArgs.Empty)
+            Case Keys.Control Or Keys.Shift Or Keys.P : ToolStripMenuItem10_Click(ToolStripMenuItem10, EventArgs.Empty)
+            Case Keys.Control Or Keys.Shift Or Keys.E : ToolStripMenuItem3_Click(ToolStripMenuItem3, EventArgs.Empty)
+            Case Keys.Control Or Keys.Shift Or Keys.F1 : ShowAllChromeToolStripMenuItem_Click(ShowAllChromeToolStripMenuItem, EventArgs.Empty)
+            Case Keys.Control Or Keys.Shift Or Keys.F2 : ShowCompactChromeToolStripMenuItem_Click(ShowCompactChromeToolStripMenuItem, EventArgs.Empty)
+            Case Keys.Control Or Keys.Shift Or Keys.F3 : NoChromeFullScreenToolStripMenuItem_Click(NoChromeFullScreenToolStripMenuItem, EventArgs.Empty)
+            Case Keys.Control Or Keys.Right, Keys.Control Or Keys.Left : ToolStripMenuItem6_Click(ToolStripMenuItem6, EventArgs.Empty)
+            Case Keys.Control Or Keys.Shift Or Keys.Right, Keys.Control Or Keys.Shift Or Keys.Left : ToolStripMenuItem2_Click(ToolStripMenuItem2, EventArgs.Empty)
+            Case Keys.F11 : ToolStripMenuItem12_Click(ToolStripMenuItem12, EventArgs.Empty)
+            Case Keys.Control Or Keys.Shift Or Keys.C, Keys.F12 : ShowDeveloperToolsToolStripMenuItem_Click(ShowDeveloperToolsToolStripMenuItem, EventArgs.Empty)
+            Case Keys.Control Or Keys.F : FindMenuItem_Click(FindMenuItem, EventArgs.Empty)
+            Case Keys.Alt Or Keys.F4 : CloseToolStripMenuItem_Click(CloseToolStripMenuItem, EventArgs.Empty)
+            Case Else : handled = False
+        End Select
     End Sub
 
 #End Region

@@ -36,6 +36,34 @@ Public Class LayoutMenuTests
     End Sub
 
     <Fact>
+    Public Sub TheMenuOpensOnThePageAndShortcutsRunTheirItemsAlsoBackFromFullScreen()
+        Using sim As New Simulator
+            Dim size As Size = sim.Form.Size
+            sim.UserDoes("OnKeyDown", New KeyEventArgs(Keys.F11))
+            Assert.Equal(Screen.FromControl(sim.Form).Bounds, sim.Form.Bounds)
+            sim.UserDoes("OnMouseUp", New MouseEventArgs(MouseButtons.Right, 1, 30, 40, 0))
+            Assert.True(sim.Form.ContextMenuStrip1.Visible)
+            sim.Form.ToolStripMenuItem12.PerformClick()
+            Assert.Equal(size, sim.Form.Size)
+
+            sim.UserDoes("OnKeyDown", New KeyEventArgs(Keys.Control Or Keys.P))
+            Assert.Equal("true", sim.Eval("window.printed"))
+            sim.UserDoes("OnKeyDown", New KeyEventArgs(Keys.Alt Or Keys.D))
+            Assert.True(sim.Form.TextBox1.Visible)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ADeviceChangeKeepsTheWindowOnTheScreen()
+        Using sim As New Simulator
+            sim.ChooseDevice(1)
+            sim.ChooseDevice(5)
+            Dim area As Rectangle = Screen.FromControl(sim.Form).WorkingArea
+            Assert.True(sim.Form.Left >= area.Left AndAlso sim.Form.Top >= area.Top, "at " & sim.Form.Location.ToString())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub FullScreenDesktopFillsTheScreenAndASecondToggleRestores()
         Using sim As New Simulator
             Dim size As Size = sim.Form.Size, location As Point = sim.Form.Location, viewport As Size = sim.Form.pnlWebHost.Size

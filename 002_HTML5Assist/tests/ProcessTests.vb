@@ -15,7 +15,7 @@ Public Class LinkedInstanceTests
                                                   Do
                                                       Dim c As HttpListenerContext = listener.GetContext()
                                                       SyncLock agents
-                                                          agents.Add(c.Request.UserAgent)
+                                                          agents.Add(c.Request.UserAgent & " " & c.Request.Url.AbsolutePath)
                                                       End SyncLock
                                                       c.Response.Close()
                                                   Loop
@@ -29,7 +29,7 @@ Public Class LinkedInstanceTests
                 Dim devices As Dictionary(Of Integer, Device) = ModGlobals.dataAccess.getAllDevices()
                 sim.ChooseDevice(1)
                 sim.OpenMenu()
-                sim.Click(sim.Form.mnuNewInstance.DropDownItems.Cast(Of ToolStripMenuItem).First(Function(i) CInt(i.Tag) = 3))
+                sim.Click(sim.Form.mnuNewInstance.DropDownItems.Cast(Of ToolStripMenuItem).First(Function(i) CInt(i.Tag) = 0))
                 Assert.True(sim.Workspace.Heard("^child_open"))
                 Assert.True(Workspace.WaitFor(Function() sim.Form.Label1.Text.EndsWith("| x2")))
                 Dim child As Process = Workspace.ProcessesWith("/GUID=" & sim.Workspace.ProjectGuid).Single()
@@ -40,10 +40,10 @@ Public Class LinkedInstanceTests
                                               End Function))
 
                 Workspace.WaitFor(Function() False, 500)
-                sim.Go(url)
+                sim.Go(url & "Pages/One.html")
                 Assert.True(Workspace.WaitFor(Function()
                                                   SyncLock agents
-                                                      Return agents.Contains(devices(3).ua)
+                                                      Return agents.Contains(devices(0).ua & " /Pages/One.html")
                                                   End SyncLock
                                               End Function))
 

@@ -134,16 +134,24 @@ Public Class Simulator
     Public ReadOnly Form As test
     Public ReadOnly Workspace As New Workspace
 
-    Public Sub New(Optional prepare As Action(Of Workspace) = Nothing)
+    Public Sub New(Optional prepare As Action(Of Workspace) = Nothing, Optional configure As Action(Of test) = Nothing)
         If prepare IsNot Nothing Then prepare(Workspace)
         ModGlobals.loadSkins()
         ModGlobals.gProjectGUID = Workspace.ProjectGuid
         ModGlobals.applicationMode = PublicEnums.AppMode.appMode_IDE
         ModGlobals.gForceURL = ""
-        ModGlobals.gForceDeviceID = 0
+        ModGlobals.gForceDeviceID = -1
         Form = New test()
+        If configure IsNot Nothing Then configure(Form)
         Form.Show()
-        Assert.True(Workspace.WaitFor(Function() Form.PlumCEFBrowser1.url = Workspace.PageUrl("index.html")))
+        Assert.True(Workspace.WaitFor(Function() Form.PlumCEFBrowser1.url.StartsWith("file:")))
+    End Sub
+
+    ''' <summary>Does to the page what the user does: a key, a right-click.</summary>
+    Public Sub UserDoes(onEvent As String, e As EventArgs)
+        Dim view As Control = Control.FromHandle(Form.PlumCEFBrowser1.renderWindowHandle)
+        view.GetType().GetMethod(onEvent, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(view, {e})
+        Application.DoEvents()
     End Sub
 
     ''' <summary>Right-clicks the window, as the user opens the menu.</summary>

@@ -11,7 +11,7 @@ Public Class StartTests
                 Assert.True(w.Heard("^|nav|" & w.PageUrl("index.html")))
                 w.CloseAll(p)
 
-                p = w.Start("/BLANK /URL=" & w.PageUrl("page2.html"))
+                p = w.Start("/URL=" & w.PageUrl("page2.html"))
                 Assert.True(w.Heard("^child_open"))
                 Assert.True(w.Heard("^|nav|" & w.PageUrl("page2.html")))
                 w.CloseAll(p)

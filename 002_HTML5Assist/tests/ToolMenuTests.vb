@@ -79,6 +79,9 @@ Public Class ToolMenuTests
             map.btnSave.PerformClick()
             Assert.Equal("51.5", ModGlobals.dataAccess.getProjectPref(sim.Workspace.ProjectGuid, "lat", ""))
             Assert.Equal("-0.12", ModGlobals.dataAccess.getProjectPref(sim.Workspace.ProjectGuid, "lon", ""))
+            sim.Click(sim.Form.ToolStripMenuItem11)
+            Application.OpenForms.OfType(Of frmMap).Single().btnCancel.PerformClick()
+            Assert.Empty(Application.OpenForms.OfType(Of frmMap))
         End Using
     End Sub
 
@@ -137,6 +140,26 @@ Public Class SettingsMenuTests
             Assert.Equal("3", ModGlobals.dataAccess.getProjectPref(sim.Workspace.ProjectGuid, "activeDevice", ""))
             Assert.Equal(New Size(380, 760), sim.Form.ClientSize)
             Assert.True(File.Exists(Path.Combine(ModGlobals.thumbnailsDirectory, sim.Workspace.ProjectGuid & ".png")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ProjectSettingsTakeEffectAtStartUp()
+        Dim gpuOff As Boolean = False, smooth As Boolean = False
+        Using sim As New Simulator(Sub(w)
+                                       For Each pref As String() In {({"gpu", "0"}), ({"autoOpenDevTools", "1"}), ({"mostRecentPage", w.PageUrl("page2.html")})}
+                                           ModGlobals.dataAccess.setProjectPref(w.ProjectGuid, pref(0), pref(1))
+                                       Next
+                                   End Sub,
+                                   Sub(f) AddHandler f.PlumCEFBrowser1.OnCEFBeforeCommandLineProcessing, Sub(t, c)
+                                                                                                        gpuOff = c.HasSwitch("disable-gpu")
+                                                                                                        smooth = c.HasSwitch("enable-smooth-scrolling")
+                                                                                                    End Sub)
+            Assert.True(gpuOff AndAlso smooth)
+            Assert.Equal(sim.Workspace.PageUrl("page2.html"), sim.Form.PlumCEFBrowser1.url)
+            Assert.True(Workspace.WaitFor(Function() Application.OpenForms.Cast(Of Form).Any(Function(f) f.Text = "HTML5.Assist Developer Tools - Sample site")))
+            sim.Go(sim.Workspace.PageUrl("index.html"))
+            Assert.Equal(sim.Workspace.PageUrl("index.html"), ModGlobals.dataAccess.getProjectPref(sim.Workspace.ProjectGuid, "mostRecentPage", ""))
         End Using
     End Sub
 
