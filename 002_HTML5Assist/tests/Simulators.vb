@@ -36,7 +36,15 @@ Public Class Workspace
             cmd.Parameters.AddWithValue("@f", ProjectFolder)
             cmd.ExecuteNonQuery()
         End Using
-        _listener = _xd.Listeners.GetListenerForMode(XDTransportMode.HighPerformanceUI)
+        ' The listener raises its messages through the context it is made under: none here, so that
+        ' this test's context is not left waiting for messages still being handled as it ends.
+        Dim context As SynchronizationContext = SynchronizationContext.Current
+        SynchronizationContext.SetSynchronizationContext(Nothing)
+        Try
+            _listener = _xd.Listeners.GetListenerForMode(XDTransportMode.HighPerformanceUI)
+        Finally
+            SynchronizationContext.SetSynchronizationContext(context)
+        End Try
         _broadcaster = _xd.Broadcasters.GetBroadcasterForMode(XDTransportMode.HighPerformanceUI)
         AddHandler _listener.MessageReceived, Sub(s, e)
                                                    SyncLock Messages

@@ -2,10 +2,10 @@ Imports System.IO
 
 Public Class PageMenuTests
 
-    ''' <summary>An executable that writes the arguments it is started with to a file.</summary>
+    ''' <summary>An executable that writes the arguments it is started with to a file, whole once it exists.</summary>
     Private Shared Function Recorder(folder As String, name As String, output As String) As String
         Dim p As String = Path.Combine(folder, name)
-        File.WriteAllText(p, "#!/bin/sh" & vbLf & "echo ""$1"" > """ & output & """" & vbLf)
+        File.WriteAllText(p, "#!/bin/sh" & vbLf & "echo ""$1"" > """ & output & ".tmp"" && mv """ & output & ".tmp"" """ & output & """" & vbLf)
         Mono.Unix.Native.Syscall.chmod(p, Mono.Unix.Native.FilePermissions.ACCESSPERMS)
         Return p
     End Function
