@@ -86,10 +86,19 @@ Friend Class FileListener
 
     Private ReadOnly _sync As SynchronizationContext = SynchronizationContext.Current
     Private ReadOnly _seen As New Dictionary(Of String, HashSet(Of String))
+    Private _stopping As Boolean
 
+    ''' <summary>
+    ''' The polling stops when the process ends: the runtime finalizes every object at exit, and a
+    ''' directory listing left half done would keep it waiting without end.
+    ''' </summary>
     Public Sub New()
         Dim t As New Thread(AddressOf Poll) With {.IsBackground = True}
         t.Start()
+        AddHandler AppDomain.CurrentDomain.ProcessExit, Sub()
+                                                            _stopping = True
+                                                            t.Join(1000)
+                                                        End Sub
     End Sub
 
     ''' <summary>Messages already on the channel when it is registered are not delivered.</summary>
@@ -102,7 +111,7 @@ Friend Class FileListener
     End Sub
 
     Private Sub Poll()
-        Do
+        Do Until _stopping
             Thread.Sleep(50)
             Dim received As New List(Of DataGram)
             SyncLock _seen
