@@ -129,7 +129,7 @@ Public Class CefBrowserHost
     Friend View As Control
     Private _devTools As CefBrowser
     Private _zoomLevel As Double
-    Friend Closed As Boolean
+    Private _closed As Boolean
 
     Friend Sub New(browser As CefBrowser)
         _browser = browser
@@ -166,8 +166,8 @@ Public Class CefBrowserHost
     End Function
 
     Public Sub CloseBrowser(forceClose As Boolean)
-        If Closed Then Return
-        Closed = True
+        If _closed Then Return
+        _closed = True
         CloseDevTools()
         Dim ls As CefLifeSpanHandler = _browser.Client.GetLifeSpanHandler()
         If ls IsNot Nothing Then
@@ -314,19 +314,14 @@ Public Class CefFrame
     End Sub
 
     ''' <summary>
-    ''' A page's alert, confirm or prompt: the client's handler answers through the callback, and the
-    ''' script waits for it; unhandled or suppressed, the dialog is dismissed.
+    ''' A page's alert, confirm or prompt: the client's handler answers through the callback; unhandled,
+    ''' suppressed or unanswered, the dialog is dismissed.
     ''' </summary>
     Private Function Dialog(type As CefJSDialogType, message As String, defaultText As String) As Object
         Dim jh As CefJSDialogHandler = _browser.Client.GetJSDialogHandler()
         Dim callback As New CefJSDialogCallback
         Dim suppress As Boolean = False
-        If jh IsNot Nothing AndAlso jh.OnJSDialog(_browser, Url, "", type, If(message, ""), If(defaultText, ""), callback, suppress) AndAlso Not suppress Then
-            Do Until callback.Answered OrElse _browser.GetHost().Closed
-                Application.DoEvents()
-                Thread.Sleep(5)
-            Loop
-        End If
+        If jh Is Nothing OrElse Not jh.OnJSDialog(_browser, Url, "", type, If(message, ""), If(defaultText, ""), callback, suppress) OrElse suppress Then callback.Success = False
         Select Case type
             Case CefJSDialogType.Confirm : Return callback.Success
             Case CefJSDialogType.Prompt : Return If(callback.Success, callback.UserInput, Nothing)
@@ -449,20 +444,16 @@ Public Class CefFrame
         Dim callback As New CefDownloadItemCallback
         Using input As Stream = resp.GetResponseStream(), output As New FileStream(target, FileMode.Create)
             Dim buffer(65535) As Byte
-            Do
-                Dim n As Integer = input.Read(buffer, 0, buffer.Length)
-                If n <= 0 Then Exit Do
+            Dim n As Integer = input.Read(buffer, 0, buffer.Length)
+            Do While n > 0
                 output.Write(buffer, 0, n)
                 item.ReceivedBytes += n
                 dh.OnDownloadUpdated(_browser, item, callback)
-            Loop Until callback.Cancelled
+                n = input.Read(buffer, 0, buffer.Length)
+            Loop
         End Using
-        If callback.Cancelled Then
-            File.Delete(target)
-        Else
-            item.IsComplete = True
-            dh.OnDownloadUpdated(_browser, item, callback)
-        End If
+        item.IsComplete = True
+        dh.OnDownloadUpdated(_browser, item, callback)
     End Sub
 End Class
 

@@ -280,14 +280,12 @@ End Class
 
 ''' <summary>Carries the answer to a page's alert, confirm or prompt back to the script.</summary>
 Public Class CefJSDialogCallback
-    Friend Answered As Boolean
     Friend Success As Boolean
     Friend UserInput As String
 
     Public Sub [Continue](success As Boolean, userInput As String)
         Me.Success = success
         Me.UserInput = userInput
-        Answered = True
     End Sub
 End Class
 
@@ -307,9 +305,4 @@ Public Class CefBeforeDownloadCallback
 End Class
 
 Public Class CefDownloadItemCallback
-    Friend Cancelled As Boolean
-
-    Public Sub Cancel()
-        Cancelled = True
-    End Sub
 End Class
