@@ -240,7 +240,7 @@ Public Class CustomSchemeHandler_XHR
                 Dim cefctrl As PlumCEFBrowser
                 cefctrl = getUserControlByBrowserID(_cefBrowser.Identifier)
                 cefctrl.callHost(commanderDelim, tData, rData)
-                _by = System.Text.Encoding.ASCII.GetBytes(_jss.Serialize(rData))
+                _by = System.Text.Encoding.UTF8.GetBytes(_jss.Serialize(rData))
                 responseLength = _by.Length
                 redirectUrl = ""
             Else
@@ -248,7 +248,7 @@ Public Class CustomSchemeHandler_XHR
                 cefctrl = getUserControlByBrowserID(_cefBrowser.Identifier)
                 Dim output As String = ""
                 cefctrl.callHostJSON(commanderDelim, arr(4), output)
-                _by = System.Text.Encoding.ASCII.GetBytes(output)
+                _by = System.Text.Encoding.UTF8.GetBytes(output)
                 responseLength = _by.Length
                 redirectUrl = ""
             End If

@@ -684,6 +684,7 @@ Partial Public Class PlumCEFBrowser
 
     Private Sub OnDownloadUpdated(browser As CefBrowser, downloadItem As CefDownloadItem, callback As CefDownloadItemCallback) Implements IDownloadHandler.OnDownloadUpdated
         RaiseEvent OnCEFDownloadUpdated(browser, downloadItem, callback)
+        If downloadItem.IsComplete Then RaiseEvent OnCEFDownloadComplete(browser, downloadItem)
     End Sub
 
     Public Function OnFileDialog(browser As CefBrowser, mode As CefFileDialogMode, title As String, defaultFilePath As String, acceptFilters As String, selectedAcceptFilter As String, callback As CefFileDialogCallback) As Boolean Implements IDialogHandler.OnFileDialog

@@ -7,6 +7,7 @@ Public Class HostCallTests
         Implements INativeCode
         Public Sub callNativeCode(method As String, args As Dictionary(Of String, Object), retArgs As Dictionary(Of String, Object)) Implements INativeCode.callNativeCode
             retArgs("sum") = CInt(args("a")) + CInt(args("b"))
+            retArgs("text") = "héllo Zoë"
         End Sub
     End Class
 
@@ -20,13 +21,13 @@ Public Class HostCallTests
     Public Sub AnXhrRequestReachesTheHostAndGetsItsJsonReply()
         Using h As New Host(Sub(b)
                                 AddHandler b.OnCEFAfterCreated, Sub(br) b.Tag = br
-                                AddHandler b.OnCallNativeCodeJSON, Sub(m As String, a As String, ByRef o As String) o = "{""method"":""" & m & """,""length"":" & a.Length & "}"
+                                AddHandler b.OnCallNativeCodeJSON, Sub(m As String, a As String, ByRef o As String) o = "{""method"":""" & m & " héllo Zoë"",""length"":" & a.Length & "}"
                             End Sub)
             h.Browser._nativeCodeHandler = New Adder
             h.Go("xhr://callhost/|cb|add|" & Uri.EscapeDataString("{""a"":2,""b"":3}"))
-            Assert.Equal("{""sum"":5}", Source(h))
+            Assert.Equal("{""sum"":5,""text"":""héllo Zoë""}", Source(h))
             h.Go("xhr://callhost/|JSON|cb|count|" & Uri.EscapeDataString("[1,2]"))
-            Assert.Equal("{""method"":""count"",""length"":5}", Source(h))
+            Assert.Equal("{""method"":""count héllo Zoë"",""length"":5}", Source(h))
         End Using
     End Sub
 End Class

@@ -8,8 +8,8 @@ Public Class InputTests
         Dim log As New List(Of String)
         Using h As New Host(Sub(b)
                                 AddHandler b.OnCEFPreKeyEvent, Sub(br As CefBrowser, k As CefKeyEvent, o As IntPtr, ByRef shortcut As Boolean, ByRef handled As Boolean)
-                                                                   log.Add("pre " & k.WindowsKeyCode & " " & k.Modifiers.ToString())
-                                                                   handled = k.WindowsKeyCode = Keys.F5
+                                                                   log.Add("pre " & k.EventType.ToString() & " " & k.WindowsKeyCode & " " & k.Modifiers.ToString())
+                                                                   handled = k.WindowsKeyCode = Keys.F5 AndAlso k.EventType = CefKeyEventType.RawKeyDown
                                                                End Sub
                                 AddHandler b.OnCEFKeyEvent, Sub(br As CefBrowser, k As CefKeyEvent, o As IntPtr, ByRef handled As Boolean) log.Add("key " & k.WindowsKeyCode)
                                 AddHandler b.OnCEFTakeFocus, Sub(br, nextFocus) log.Add("take " & nextFocus)
@@ -18,10 +18,11 @@ Public Class InputTests
                             End Sub)
             log.Clear()
             h.UserDoes("OnKeyDown", New KeyEventArgs(Keys.F5))
+            h.UserDoes("OnKeyUp", New KeyEventArgs(Keys.F5))
             h.UserDoes("OnKeyDown", New KeyEventArgs(Keys.Control Or Keys.P))
             h.UserDoes("OnKeyDown", New KeyEventArgs(Keys.Shift Or Keys.Tab))
             h.UserDoes("OnGotFocus", EventArgs.Empty)
-            Assert.Equal({"pre 116 None", "pre 80 ControlDown", "key 80", "pre 9 ShiftDown", "key 9", "take False", "set", "got"}, log)
+            Assert.Equal({"pre RawKeyDown 116 None", "pre KeyUp 116 None", "key 116", "pre RawKeyDown 80 ControlDown", "key 80", "pre RawKeyDown 9 ShiftDown", "key 9", "take False", "set", "got"}, log)
         End Using
     End Sub
 
@@ -78,7 +79,7 @@ Public Class InputTests
         Dim data(99999) As Byte
         Call New Random(7).NextBytes(data)
         Dim target As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".bin")
-        Dim suggested As String = "", updates As New List(Of Boolean)
+        Dim suggested As String = "", updates As New List(Of String)
         Using server As New LoopbackServer(Sub(c)
                                                c.Response.AddHeader("Content-Disposition", "attachment; filename=""report.bin""")
                                                c.Response.OutputStream.Write(data, 0, data.Length)
@@ -88,13 +89,14 @@ Public Class InputTests
                                                                       suggested = name
                                                                       callback.Continue(target, False)
                                                                   End Sub
-                                AddHandler b.OnCEFDownloadUpdated, Sub(br, item, callback) updates.Add(item.IsComplete)
+                                AddHandler b.OnCEFDownloadUpdated, Sub(br, item, callback) updates.Add(If(item.IsComplete, "done", "piece"))
+                                AddHandler b.OnCEFDownloadComplete, Sub(br, item) updates.Add("complete")
                             End Sub)
             h.Go(server.Url & "report")
             Assert.Equal("report.bin", suggested)
             Assert.Equal(data, File.ReadAllBytes(target))
-            Assert.True(updates.Last())
-            Assert.Single(updates.Where(Function(done) done))
+            Assert.Equal("complete", updates.Last())
+            Assert.Equal({"done", "complete"}, updates.Where(Function(u) u <> "piece"))
         End Using
     End Sub
 

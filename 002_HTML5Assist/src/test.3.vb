@@ -592,24 +592,7 @@ Partial Public Class test
         _contextMenuX = x
         _contextMenuY = y
 
-        ShowDeveloperToolsToolStripMenuItem.Enabled = Not _devToolsActive
-        InspectElementMenuItem.Enabled = Not _devToolsActive
-        ToolStripMenuItem12.Enabled = _desktopBrowserMode
-
-        If isMainInstance() Then
-            ToolStripMenuItem11.Enabled = (Val(dataAccess.getProjectPref(_thisProject.guid, "geo", "1")) = 1)
-        Else
-            ToolStripMenuItem11.Enabled = False
-        End If
-
-        ToolStripMenuItem1.Enabled = True
-
-        If PlumCEFBrowser1.url IsNot Nothing Then
-            ToolStripMenuItem3.Enabled = PlumCEFBrowser1 IsNot Nothing AndAlso PlumCEFBrowser1.url.StartsWith("file:") AndAlso _codeEditor.Length > 0
-        Else
-            ToolStripMenuItem3.Enabled = False
-        End If
-        ToolStripMenuItem4.Enabled = True
+        updateMenuItemStates()
 
         ' This fixed project guid is shown as the ad-hoc instance rather than by project name.
         If _thisProject.guid.ToLower = "3F32DD01-4B6F-45BA-B8CD-34D56FE9EB5A".ToLower Then
@@ -617,36 +600,6 @@ Partial Public Class test
         Else
             BrowserRuntimeSettingsToolStripMenuItem.Text = _thisProject.name & " - Settings"
         End If
-
-        If isMainInstance() AndAlso _projectStartPageFullPath.Length > 0 Then
-            ToolStripMenuItem7.Enabled = True
-        Else
-            ToolStripMenuItem7.Enabled = False
-        End If
-
-        ShowCompactChromeToolStripMenuItem.Enabled = Not _desktopBrowserMode AndAlso Not resizableDesktopBrowserMode()
-
-        If Not isMainInstance() Then
-            mnuNewInstance.Enabled = False
-            ToolStripMenuItem8.Enabled = False
-            ToolStripMenuItem9.Enabled = False
-            BrowserRuntimeSettingsToolStripMenuItem.Enabled = False
-        End If
-
-        If _desktopBrowserMode Then
-            ToolStripMenuItem6.Enabled = False
-            ToolStripMenuItem2.Enabled = False
-        Else
-            ToolStripMenuItem6.Enabled = True
-            If _linkedInstances > 0 Then
-                ToolStripMenuItem2.Enabled = True
-            Else
-                ToolStripMenuItem2.Enabled = False
-            End If
-        End If
-
-        mnuBack.Enabled = _canGoBack
-        mnuForward.Enabled = _canGoForward
 
         'build menu as necessary to avoid re-resizing a form when a message from another process arrives - rare user case 
         'User could do this from db & settings files no problem. 1-2 secs idle time to load it to memory.
@@ -690,6 +643,61 @@ Partial Public Class test
         ContextMenuStrip1.Visible = True
         ContextMenuStrip1.Show(ctl, x, y)
 
+    End Sub
+
+    ''' <summary>
+    ''' The enabled state of the menu's items for the current mode: worked out when the menu opens
+    ''' and when a shortcut is pressed.
+    ''' </summary>
+    Private Sub updateMenuItemStates()
+        ShowDeveloperToolsToolStripMenuItem.Enabled = Not _devToolsActive
+        InspectElementMenuItem.Enabled = Not _devToolsActive
+        ToolStripMenuItem12.Enabled = _desktopBrowserMode
+
+        If isMainInstance() Then
+            ToolStripMenuItem11.Enabled = (Val(dataAccess.getProjectPref(_thisProject.guid, "geo", "1")) = 1)
+        Else
+            ToolStripMenuItem11.Enabled = False
+        End If
+
+        ToolStripMenuItem1.Enabled = True
+
+        If PlumCEFBrowser1.url IsNot Nothing Then
+            ToolStripMenuItem3.Enabled = PlumCEFBrowser1 IsNot Nothing AndAlso PlumCEFBrowser1.url.StartsWith("file:") AndAlso _codeEditor.Length > 0
+        Else
+            ToolStripMenuItem3.Enabled = False
+        End If
+        ToolStripMenuItem4.Enabled = True
+
+        If isMainInstance() AndAlso _projectStartPageFullPath.Length > 0 Then
+            ToolStripMenuItem7.Enabled = True
+        Else
+            ToolStripMenuItem7.Enabled = False
+        End If
+
+        ShowCompactChromeToolStripMenuItem.Enabled = Not _desktopBrowserMode AndAlso Not resizableDesktopBrowserMode()
+
+        If Not isMainInstance() Then
+            mnuNewInstance.Enabled = False
+            ToolStripMenuItem8.Enabled = False
+            ToolStripMenuItem9.Enabled = False
+            BrowserRuntimeSettingsToolStripMenuItem.Enabled = False
+        End If
+
+        If _desktopBrowserMode Then
+            ToolStripMenuItem6.Enabled = False
+            ToolStripMenuItem2.Enabled = False
+        Else
+            ToolStripMenuItem6.Enabled = True
+            If _linkedInstances > 0 Then
+                ToolStripMenuItem2.Enabled = True
+            Else
+                ToolStripMenuItem2.Enabled = False
+            End If
+        End If
+
+        mnuBack.Enabled = _canGoBack
+        mnuForward.Enabled = _canGoForward
     End Sub
 
     Private Sub mnuBack_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuBack.Click

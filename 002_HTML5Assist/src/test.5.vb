@@ -270,36 +270,39 @@ Partial Public Class test
     End Sub
 
     ''' <summary>
-    ''' A key pressed in the page: each shortcut the simulator's menu shows runs its item's handler;
-    ''' any other key goes on to the page.
+    ''' A key pressed in the page: each shortcut the simulator's menu shows runs its item once, on the
+    ''' key going down, when the menu would show the item enabled; any other key goes on to the page.
     ''' </summary>
     Private Sub PlumCEFBrowser1_OnCEFPreKeyEvent(ByVal browser As CefBrowser, ByVal keyEvent As CefKeyEvent, ByVal osEvent As IntPtr, ByRef isKeyboardShortcut As Boolean, ByRef handled As Boolean) Handles PlumCEFBrowser1.OnCEFPreKeyEvent
-        If applicationMode <> AppMode.appMode_IDE Then Exit Sub
+        If applicationMode <> AppMode.appMode_IDE OrElse keyEvent.EventType <> CefKeyEventType.RawKeyDown Then Exit Sub
         Dim key As Keys = CType(keyEvent.WindowsKeyCode, Keys)
         If (keyEvent.Modifiers And CefEventFlags.ShiftDown) <> 0 Then key = key Or Keys.Shift
         If (keyEvent.Modifiers And CefEventFlags.ControlDown) <> 0 Then key = key Or Keys.Control
         If (keyEvent.Modifiers And CefEventFlags.AltDown) <> 0 Then key = key Or Keys.Alt
-        handled = True
+        Dim item As ToolStripMenuItem
         Select Case key
-            Case Keys.Alt Or Keys.D : ToolStripMenuItem1_Click(ToolStripMenuItem1, EventArgs.Empty)
-            Case Keys.Back : mnuBack_Click(mnuBack, EventArgs.Empty)
-            Case Keys.Shift Or Keys.Back : mnuForward_Click(mnuForward, EventArgs.Empty)
-            Case Keys.F5 : mnuReload_Click(mnuReload, EventArgs.Empty)
-            Case Keys.Control Or Keys.Shift Or Keys.F5 : ToolStripMenuItem7_Click(ToolStripMenuItem7, EventArgs.Empty)
-            Case Keys.Control Or Keys.P : mnuPrint_Click(mnuPrint, EventArgs.Empty)
-            Case Keys.Control Or Keys.Shift Or Keys.P : ToolStripMenuItem10_Click(ToolStripMenuItem10, EventArgs.Empty)
-            Case Keys.Control Or Keys.Shift Or Keys.E : ToolStripMenuItem3_Click(ToolStripMenuItem3, EventArgs.Empty)
-            Case Keys.Control Or Keys.Shift Or Keys.F1 : ShowAllChromeToolStripMenuItem_Click(ShowAllChromeToolStripMenuItem, EventArgs.Empty)
-            Case Keys.Control Or Keys.Shift Or Keys.F2 : ShowCompactChromeToolStripMenuItem_Click(ShowCompactChromeToolStripMenuItem, EventArgs.Empty)
-            Case Keys.Control Or Keys.Shift Or Keys.F3 : NoChromeFullScreenToolStripMenuItem_Click(NoChromeFullScreenToolStripMenuItem, EventArgs.Empty)
-            Case Keys.Control Or Keys.Right, Keys.Control Or Keys.Left : ToolStripMenuItem6_Click(ToolStripMenuItem6, EventArgs.Empty)
-            Case Keys.Control Or Keys.Shift Or Keys.Right, Keys.Control Or Keys.Shift Or Keys.Left : ToolStripMenuItem2_Click(ToolStripMenuItem2, EventArgs.Empty)
-            Case Keys.F11 : ToolStripMenuItem12_Click(ToolStripMenuItem12, EventArgs.Empty)
-            Case Keys.Control Or Keys.Shift Or Keys.C, Keys.F12 : ShowDeveloperToolsToolStripMenuItem_Click(ShowDeveloperToolsToolStripMenuItem, EventArgs.Empty)
-            Case Keys.Control Or Keys.F : FindMenuItem_Click(FindMenuItem, EventArgs.Empty)
-            Case Keys.Alt Or Keys.F4 : CloseToolStripMenuItem_Click(CloseToolStripMenuItem, EventArgs.Empty)
-            Case Else : handled = False
+            Case Keys.Alt Or Keys.D : item = ToolStripMenuItem1
+            Case Keys.Back : item = mnuBack
+            Case Keys.Shift Or Keys.Back : item = mnuForward
+            Case Keys.F5 : item = mnuReload
+            Case Keys.Control Or Keys.Shift Or Keys.F5 : item = ToolStripMenuItem7
+            Case Keys.Control Or Keys.P : item = mnuPrint
+            Case Keys.Control Or Keys.Shift Or Keys.P : item = ToolStripMenuItem10
+            Case Keys.Control Or Keys.Shift Or Keys.E : item = ToolStripMenuItem3
+            Case Keys.Control Or Keys.Shift Or Keys.F1 : item = ShowAllChromeToolStripMenuItem
+            Case Keys.Control Or Keys.Shift Or Keys.F2 : item = ShowCompactChromeToolStripMenuItem
+            Case Keys.Control Or Keys.Shift Or Keys.F3 : item = NoChromeFullScreenToolStripMenuItem
+            Case Keys.Control Or Keys.Right, Keys.Control Or Keys.Left : item = ToolStripMenuItem6
+            Case Keys.Control Or Keys.Shift Or Keys.Right, Keys.Control Or Keys.Shift Or Keys.Left : item = ToolStripMenuItem2
+            Case Keys.F11 : item = ToolStripMenuItem12
+            Case Keys.Control Or Keys.Shift Or Keys.C, Keys.F12 : item = ShowDeveloperToolsToolStripMenuItem
+            Case Keys.Control Or Keys.F : item = FindMenuItem
+            Case Keys.Alt Or Keys.F4 : item = CloseToolStripMenuItem
+            Case Else : Exit Sub
         End Select
+        updateMenuItemStates()
+        handled = item.Enabled
+        If handled Then item.PerformClick()
     End Sub
 
 #End Region

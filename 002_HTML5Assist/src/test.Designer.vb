@@ -152,7 +152,7 @@ Partial Class test
         'mnuForward
         '
         Me.mnuForward.Name = "mnuForward"
-        Me.mnuForward.ShortcutKeyDisplayString = "Shit+Backspace"
+        Me.mnuForward.ShortcutKeyDisplayString = "Shift+Backspace"
         Me.mnuForward.Size = New System.Drawing.Size(509, 22)
         Me.mnuForward.Text = "Forward"
         '

@@ -39,17 +39,35 @@ Public Class LayoutMenuTests
     Public Sub TheMenuOpensOnThePageAndShortcutsRunTheirItemsAlsoBackFromFullScreen()
         Using sim As New Simulator
             Dim size As Size = sim.Form.Size
-            sim.UserDoes("OnKeyDown", New KeyEventArgs(Keys.F11))
+            sim.Press(Keys.F11)
             Assert.Equal(Screen.FromControl(sim.Form).Bounds, sim.Form.Bounds)
             sim.UserDoes("OnMouseUp", New MouseEventArgs(MouseButtons.Right, 1, 30, 40, 0))
             Assert.True(sim.Form.ContextMenuStrip1.Visible)
-            sim.Form.ToolStripMenuItem12.PerformClick()
+            sim.Form.ContextMenuStrip1.Close()
+            sim.Press(Keys.F11)
             Assert.Equal(size, sim.Form.Size)
 
-            sim.UserDoes("OnKeyDown", New KeyEventArgs(Keys.Control Or Keys.P))
+            sim.Press(Keys.Control Or Keys.P)
             Assert.Equal("true", sim.Eval("window.printed"))
-            sim.UserDoes("OnKeyDown", New KeyEventArgs(Keys.Alt Or Keys.D))
+            sim.Press(Keys.Alt Or Keys.D)
             Assert.True(sim.Form.TextBox1.Visible)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub InALinkedInstanceAShortcutRunsOnlyAnEnabledItemOncePerPress()
+        Using sim As New Simulator(configure:=Sub(f) ModGlobals.gForceDeviceID = 3)
+            Dim page2 As String = sim.Workspace.PageUrl("page2.html")
+            sim.Go(page2)
+            sim.Press(Keys.Control Or Keys.Right)
+            Assert.Equal(New Size(760, 380), sim.Form.ClientSize)
+
+            Dim loads As New List(Of String)
+            AddHandler sim.Form.PlumCEFBrowser1.OnCEFLoadStart, Sub(b, f) loads.Add(f.Url)
+            sim.Press(Keys.Control Or Keys.Shift Or Keys.F5)
+            sim.Press(Keys.F5)
+            Assert.True(Workspace.WaitFor(Function() loads.Count > 0))
+            Assert.Equal(page2, loads(0))
         End Using
     End Sub
 

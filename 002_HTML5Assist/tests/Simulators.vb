@@ -162,6 +162,12 @@ Public Class Simulator
         Application.DoEvents()
     End Sub
 
+    ''' <summary>Presses a key on the page: down, then up.</summary>
+    Public Sub Press(key As Keys)
+        UserDoes("OnKeyDown", New KeyEventArgs(key))
+        UserDoes("OnKeyUp", New KeyEventArgs(key))
+    End Sub
+
     ''' <summary>Right-clicks the window, as the user opens the menu.</summary>
     Public Sub OpenMenu()
         GetType(Control).GetMethod("OnMouseUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Form, {New MouseEventArgs(MouseButtons.Right, 1, 20, 20, 0)})

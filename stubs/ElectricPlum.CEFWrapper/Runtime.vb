@@ -458,9 +458,10 @@ Public Class CefFrame
 End Class
 
 ''' <summary>
-''' A browser's window: a key pressed in it goes to the keyboard handler (OnPreKeyEvent, then
-''' OnKeyEvent when not handled; the page has no element that takes focus, so Tab leaves it), focus
-''' to the focus handler, and a right-click to the context menu handler with the runtime's menu.
+''' A browser's window: a key pressed in it goes to the keyboard handler as its raw key-down and
+''' then its key-up (each to OnPreKeyEvent, then OnKeyEvent when not handled; the page has no
+''' element that takes focus, so Tab leaves it), focus to the focus handler, and a right-click to
+''' the context menu handler with the runtime's menu.
 ''' </summary>
 Friend Class BrowserView
     Inherits Control
@@ -482,14 +483,25 @@ Friend Class BrowserView
 
     Protected Overrides Sub OnKeyDown(e As KeyEventArgs)
         MyBase.OnKeyDown(e)
-        Dim kh As CefKeyboardHandler = _browser.Client.GetKeyboardHandler()
-        Dim ev As New CefKeyEvent With {.WindowsKeyCode = CInt(e.KeyCode), .Modifiers = If(e.Shift, CefEventFlags.ShiftDown, 0) Or If(e.Control, CefEventFlags.ControlDown, 0) Or If(e.Alt, CefEventFlags.AltDown, 0)}
-        Dim isKeyboardShortcut As Boolean = False
         e.Handled = True
-        If kh IsNot Nothing AndAlso (kh.OnPreKeyEvent(_browser, ev, IntPtr.Zero, isKeyboardShortcut) OrElse kh.OnKeyEvent(_browser, ev, IntPtr.Zero)) Then Return
+        If SendKeyEvent(e, CefKeyEventType.RawKeyDown) Then Return
         Dim fh As CefFocusHandler = _browser.Client.GetFocusHandler()
         If e.KeyCode = Keys.Tab AndAlso fh IsNot Nothing Then fh.OnTakeFocus(_browser, Not e.Shift)
     End Sub
+
+    Protected Overrides Sub OnKeyUp(e As KeyEventArgs)
+        MyBase.OnKeyUp(e)
+        e.Handled = True
+        SendKeyEvent(e, CefKeyEventType.KeyUp)
+    End Sub
+
+    ''' <summary>Whether the keyboard handler took the key.</summary>
+    Private Function SendKeyEvent(e As KeyEventArgs, type As CefKeyEventType) As Boolean
+        Dim kh As CefKeyboardHandler = _browser.Client.GetKeyboardHandler()
+        Dim ev As New CefKeyEvent With {.EventType = type, .WindowsKeyCode = CInt(e.KeyCode), .Modifiers = If(e.Shift, CefEventFlags.ShiftDown, 0) Or If(e.Control, CefEventFlags.ControlDown, 0) Or If(e.Alt, CefEventFlags.AltDown, 0)}
+        Dim isKeyboardShortcut As Boolean = False
+        Return kh IsNot Nothing AndAlso (kh.OnPreKeyEvent(_browser, ev, IntPtr.Zero, isKeyboardShortcut) OrElse kh.OnKeyEvent(_browser, ev, IntPtr.Zero))
+    End Function
 
     Protected Overrides Sub OnMouseDown(e As MouseEventArgs)
         MyBase.OnMouseDown(e)

@@ -61,6 +61,11 @@ Public Enum CefEventFlags
     AltDown = 8
 End Enum
 
+Public Enum CefKeyEventType
+    RawKeyDown = 0
+    KeyUp = 2
+End Enum
+
 Public Enum CefFocusSource
     Navigation = 0
     System = 1
@@ -245,8 +250,9 @@ Public Class CefAuthCallback
     End Sub
 End Class
 
-''' <summary>A key pressed in the browser's window: its Windows key code and the modifier keys held.</summary>
+''' <summary>A key going down or up in the browser's window: its Windows key code and the modifier keys held.</summary>
 Public Class CefKeyEvent
+    Public Property EventType As CefKeyEventType
     Public Property WindowsKeyCode As Integer
     Public Property Modifiers As CefEventFlags
 End Class
