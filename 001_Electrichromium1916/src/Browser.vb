@@ -112,7 +112,7 @@ Public Class PlumCEFRenderProcessHandler
                     browser.GetMainFrame.ExecuteJavaScript("__epRetVal = '';", "", 0)
                     ' JSON.stringify turns the result into text, so it can be read with
                     ' GetStringValue. For example, r = "1+2" leaves __epRetVal as "3".
-                    browser.GetMainFrame.ExecuteJavaScript("__epRetVal = JSON.stringify(eval('" & r & "'));", "", 0)
+                    browser.GetMainFrame.ExecuteJavaScript("__epRetVal = JSON.stringify(eval(" & HttpUtility.JavaScriptStringEncode(r, True) & "));", "", 0)
 
                     Dim retvalue As CefV8Value = globalobj.GetValue("__epRetVal")
                     Dim returnvalue As String = retvalue.GetStringValue()

@@ -152,6 +152,8 @@ Public Class CustomSchemeHandler_RES
     End Sub
 
     Protected Overrides Function ReadResponse(ByVal response As System.IO.Stream, ByVal bytesToRead As Integer, ByRef bytesRead As Integer, ByVal callback As CefCallback) As Boolean
+        If _by Is Nothing Then Return False
+        bytesToRead = Math.Min(bytesToRead, _by.Length - _bytesDone)
         response.Write(_by, _bytesDone, bytesToRead)
         _bytesDone += bytesToRead
         bytesRead = bytesToRead
@@ -254,6 +256,8 @@ Public Class CustomSchemeHandler_XHR
             End If
 
         Catch ex As Exception
+            response.Status = 500
+            response.StatusText = "Internal Server Error"
             Return
         End Try
 
@@ -269,12 +273,13 @@ Public Class CustomSchemeHandler_XHR
             Dim respText As String = ""
 
             If _by IsNot Nothing Then
+                bytesToRead = Math.Min(bytesToRead, _by.Length - _bytesDone)
                 response.Write(_by, _bytesDone, bytesToRead)
                 _bytesDone += bytesToRead
                 bytesRead = bytesToRead
             End If
         End If
-        Return True
+        Return bytesRead > 0
     End Function
 
     Protected Overrides Function CanGetCookie(ByVal cookie As CefCookie) As Boolean

@@ -395,10 +395,11 @@ Public Class CustomSchemeHandler_User
     End Sub
 
     Protected Overrides Function ReadResponse(response As IO.Stream, bytesToRead As Integer, ByRef bytesRead As Integer, callback As CefCallback) As Boolean
+        bytesToRead = Math.Min(bytesToRead, _by.Length - _bytesDone)
         response.Write(_by, _bytesDone, bytesToRead)
         _bytesDone += bytesToRead
         bytesRead = bytesToRead
-        Return True
+        Return bytesRead > 0
     End Function
 End Class
 

@@ -42,6 +42,7 @@ Public Class ScriptTests
             Assert.Equal("3", h.Browser.executeJavaScriptWithResult("1+2"))
             Assert.Equal("42", h.Browser.executeJavaScriptWithResult("x+2"))
             Assert.Equal("", h.Browser.executeJavaScriptWithResult("document.title"))
+            Assert.Equal("5", h.Browser.executeJavaScriptWithResult("'a\\b'.length +" & vbLf & "2"))
         End Using
     End Sub
 End Class

@@ -149,9 +149,14 @@ Module ModUtils
                 Dim doc As New Xml.XmlDocument
                 doc.XmlResolver = Nothing
                 doc.Load(fn)
+
+                For Each n As Xml.XmlNode In doc.SelectNodes("//Arguments")
+                    If n.InnerText.Contains(p.guid) Then Return True
+                Next
+
                 Dim node = doc.SelectSingleNode("//BrowserInfo")
                 ' When no BrowserInfo node exists the file is saved unchanged and True is
-                ' returned. Each call appends another entry, because there is no guid check here.
+                ' returned.
                 If node IsNot Nothing Then node.AppendChild(addIntegrationOption(doc, p.name & " (HTML5Assist)", "/GUID=" & p.guid))
 
                 doc.Save(fn)
@@ -231,9 +236,8 @@ Module ModUtils
     Public Function VSIntegration2013Exists(p As HTMLAssistProject) As Boolean
         Try
             Dim vspath As String = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
-            ' Only the VisualStudio 12.0 file is read, so an entry written to the VWDExpress file
-            ' is not found here.
             Dim fn As String = vspath & "\Microsoft\VisualStudio\12.0\browsers.xml"
+            If Not My.Computer.FileSystem.FileExists(fn) Then fn = vspath & "\Microsoft\VWDExpress\12.0\browsers.xml"
 
             If My.Computer.FileSystem.FileExists(fn) Then
                 Dim doc As New Xml.XmlDocument
@@ -257,6 +261,7 @@ Module ModUtils
         Try
             Dim vspath As String = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
             Dim fn As String = vspath & "\Microsoft\VisualStudio\14.0\browsers.xml"
+            If Not My.Computer.FileSystem.FileExists(fn) Then fn = vspath & "\Microsoft\VWDExpress\14.0\browsers.xml"
 
             If My.Computer.FileSystem.FileExists(fn) Then
                 Dim doc As New Xml.XmlDocument

@@ -17,7 +17,7 @@ Public Class PublicEnums
     Public Enum scrollBarStyles
         scroll_Standard = 1
         scroll_Tiny = 2
-        scroll_None = 2
+        scroll_None = 3
     End Enum
 
     Public Enum projectTypes

@@ -105,7 +105,7 @@ Partial Public Class test
 
                 If _orientation = orientations.orient_Landscape Then
                     Width = _skin.windowHeight * _scale
-                    Height = _skin.windowWidth * 1
+                    Height = _skin.windowWidth * _scale
 
                     ' In landscape the viewport takes the device's height as its width. Example: a
                     ' 320x480 device at scale 1 gives a 480x320 panel.
@@ -131,6 +131,7 @@ Partial Public Class test
                     Dim bg As Bitmap
                     bg = New Bitmap(skinPath)
 
+                    If BackgroundImage IsNot Nothing Then BackgroundImage.Dispose()
                     BackgroundImage = bg
                 End If
 
@@ -138,6 +139,7 @@ Partial Public Class test
             End If
 
         Else
+            If BackgroundImage IsNot Nothing Then BackgroundImage.Dispose()
             BackgroundImage = Nothing
 
             Dim skinPath As String = IO.Path.Combine(My.Application.Info.DirectoryPath, "skins", "bg2.png")
@@ -184,7 +186,7 @@ Partial Public Class test
                     If _activeDevice.width < _activeDevice.height Then
                         ClientSize = New System.Drawing.Size(_activeDevice.height + 120, _activeDevice.width + 20)
                     Else
-                        ClientSize = New System.Drawing.Size(_activeDevice.width + 20, _activeDevice.height + 120)
+                        ClientSize = New System.Drawing.Size(_activeDevice.width + 120, _activeDevice.height + 20)
                     End If
 
                     pnlWebHost.Left = 60
@@ -204,7 +206,7 @@ Partial Public Class test
                     If _activeDevice.width < _activeDevice.height Then
                         ClientSize = New System.Drawing.Size(_activeDevice.width + 20, _activeDevice.height + 120)
                     Else
-                        ClientSize = New System.Drawing.Size(_activeDevice.height + 120, _activeDevice.width + 20)
+                        ClientSize = New System.Drawing.Size(_activeDevice.height + 20, _activeDevice.width + 120)
                     End If
 
                     pnlWebHost.Left = 10
@@ -797,7 +799,8 @@ Partial Public Class test
     End Sub
 
     Private Sub PlumCEFBrowser1_OnCEFLoadError(ByVal browser As CefBrowser, ByVal frame As CefFrame, ByVal errorCode As CefErrorCode, ByVal errorText As String, ByVal failedUrl As String) Handles PlumCEFBrowser1.OnCEFLoadError
-        PlumCEFBrowser1.Navigate("res://error.html")
+        ' An interrupted navigation or a failing sub-frame leaves the page as it is.
+        If frame.IsMain AndAlso errorCode <> CefErrorCode.Aborted Then PlumCEFBrowser1.Navigate("res://error.html")
     End Sub
 
     ''' <summary>

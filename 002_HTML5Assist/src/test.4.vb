@@ -237,7 +237,7 @@ Partial Public Class test
             End If
 
         Catch ex As Exception
-
+            MsgBox(ex.Message, vbOKOnly + vbExclamation, getAppTitle())
         End Try
 
     End Sub
@@ -366,7 +366,7 @@ Partial Public Class test
         r.AddLine(x + width - (radius * 2), y + height, x + radius, y + height)
         r.AddArc(x, y + height - (radius * 2), radius * 2, radius * 2, 90, 90)
         r.AddLine(x, y + height - (radius * 2), x, y + radius)
-        r.AddArc(x, y, radius * 2, radius * 2, 180, 100)
+        r.AddArc(x, y, radius * 2, radius * 2, 180, 90)
         r.CloseFigure()
 
         Return r
@@ -694,11 +694,11 @@ Partial Public Class test
                     End If
                     loadProjectList(True) ' load through dictionary
 
-                    ' An admin window opened on behalf of a simulator closes itself once the last
-                    ' tracked instance has closed.
+                    ' An admin window opened on behalf of a simulator closes itself, and ends its
+                    ' process, once the last tracked instance has closed.
                     If (weWereLaunchedByASimulator()) Then
                         If (gOpenInstances.Count = 0) Then
-                            Me.Close()
+                            safeCloseApp()
                         End If
                     End If
 

@@ -62,6 +62,12 @@ Public Class VisualStudioTests
             Assert.Equal(1, doc.SelectNodes("//Browser").Count)
             Assert.Equal("/GUID=" & p.guid, doc.SelectSingleNode("//Browser/Arguments").InnerText)
             Assert.Equal("Sample site (HTML5Assist)", doc.SelectSingleNode("//Browser/Name").InnerText)
+
+            Dim express2015 As String = Path.Combine(root, "Microsoft", "VWDExpress", "14.0")
+            Directory.CreateDirectory(express2015)
+            File.WriteAllText(Path.Combine(express2015, "browsers.xml"), "<?xml version=""1.0""?><BrowserInfo></BrowserInfo>")
+            Assert.True(doVSIntegration2015(p))
+            Assert.True(VSIntegration2015Exists(p))
         Finally
             Directory.Delete(root, True)
         End Try

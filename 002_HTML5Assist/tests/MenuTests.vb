@@ -4,18 +4,26 @@ Public Class LayoutMenuTests
 
     <Fact>
     Public Sub RotateSwapsWindowAndViewportButNotInDesktopMode()
-        Using sim As New Simulator
+        ' Device 6 is device 3 stored wider than tall.
+        Using sim As New Simulator(Sub(w)
+                                       Using cn As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & Path.Combine(ModGlobals.settingsDirectory, "HTML5Assist.db")), cmd As New Mono.Data.Sqlite.SqliteCommand("INSERT INTO devices SELECT 6, 'Wide phone', height, width, ua, topChromeHeight, topChromeHeightOnScroll, topStatusBarOnlyHeight, bottomChromeHt FROM devices WHERE id = 3", cn)
+                                           cn.Open()
+                                           cmd.ExecuteNonQuery()
+                                       End Using
+                                   End Sub)
             Dim desktop As Size = sim.Form.Size
             sim.Click(sim.Form.ToolStripMenuItem6)
             Assert.Equal(desktop, sim.Form.Size)
 
-            sim.ChooseDevice(3)
-            sim.Click(sim.Form.ToolStripMenuItem6)
-            Assert.Equal(New Size(760, 380), sim.Form.ClientSize)
-            Assert.Equal(New Size(640, 360), sim.Form.pnlWebHost.ClientSize)
-            sim.Click(sim.Form.ToolStripMenuItem6)
-            Assert.Equal(New Size(380, 760), sim.Form.ClientSize)
-            Assert.Equal(New Size(360, 640), sim.Form.pnlWebHost.ClientSize)
+            For Each id As Integer In {3, 6}
+                sim.ChooseDevice(id)
+                sim.Click(sim.Form.ToolStripMenuItem6)
+                Assert.Equal(New Size(760, 380), sim.Form.ClientSize)
+                Assert.Equal(New Size(640, 360), sim.Form.pnlWebHost.ClientSize)
+                sim.Click(sim.Form.ToolStripMenuItem6)
+                Assert.Equal(New Size(380, 760), sim.Form.ClientSize)
+                Assert.Equal(New Size(360, 640), sim.Form.pnlWebHost.ClientSize)
+            Next
         End Using
     End Sub
 
@@ -105,6 +113,18 @@ Public Class NavigationMenuTests
             sim.Form.TextBox1.Text = sim.Workspace.PageUrl("page2.html")
             GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(sim.Form.TextBox1, {New KeyEventArgs(Keys.Enter)})
             Assert.True(Workspace.WaitFor(Function() sim.Form.PlumCEFBrowser1.url = sim.Workspace.PageUrl("page2.html")))
+
+            ' An interrupted navigation leaves the page shown: the error page is not asked for.
+            Dim errors As Integer = 0, browsed As New List(Of String)
+            AddHandler sim.Form.PlumCEFBrowser1.OnCefBeforeResourceLoad, Sub(b As CefBrowser, f As CefFrame, r As CefRequest, ByRef rv As CefReturnValue) If r.Url.EndsWith("stop.html") Then rv = CefReturnValue.Cancel
+            AddHandler sim.Form.PlumCEFBrowser1.OnCEFLoadError, Sub(b, f, code, text, u) errors += 1
+            AddHandler sim.Form.PlumCEFBrowser1.OnCEFBeforeBrowse, Sub(b As CefBrowser, f As CefFrame, r As CefRequest, redirect As Boolean, ByRef cancel As Boolean)
+                                                                       browsed.Add(r.Url)
+                                                                       cancel = r.Url.StartsWith("res://")
+                                                                   End Sub
+            sim.Form.PlumCEFBrowser1.Navigate(sim.Workspace.PageUrl("stop.html"))
+            Assert.True(Workspace.WaitFor(Function() errors = 1))
+            Assert.False(Workspace.WaitFor(Function() browsed.Contains("res://error.html"), 1000))
         End Using
     End Sub
 

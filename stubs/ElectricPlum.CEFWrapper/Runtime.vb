@@ -227,6 +227,13 @@ Public Class CefFrame
 
     Public Property Url As String = ""
 
+    ''' <summary>Pages load no sub-frames here: a browser's only frame is its main frame.</summary>
+    Public ReadOnly Property IsMain As Boolean
+        Get
+            Return _browser.GetMainFrame() Is Me
+        End Get
+    End Property
+
     Public ReadOnly Property V8Context As CefV8Context
         Get
             Return _context
@@ -365,12 +372,10 @@ Public Class CefFrame
             handler.GetResponseHeaders(response, length, redirectUrl)
             status = response.Status
             Using ms As New MemoryStream
-                Dim done As Long = 0
-                Do While length < 0 OrElse done < length
-                    Dim chunk As Integer = CInt(If(length < 0, 65536, Math.Min(65536, length - done)))
+                ' Reads into a buffer of a fixed size until the handler returns False (or gives nothing).
+                Do
                     Dim bytesRead As Integer = 0
-                    If Not handler.ReadResponse(ms, chunk, bytesRead, callback) OrElse bytesRead <= 0 Then Exit Do
-                    done += bytesRead
+                    If Not handler.ReadResponse(ms, 65536, bytesRead, callback) OrElse bytesRead <= 0 Then Exit Do
                 Loop
                 Return Text.Encoding.UTF8.GetString(ms.ToArray())
             End Using

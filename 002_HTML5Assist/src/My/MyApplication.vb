@@ -58,7 +58,7 @@ Namespace My
                 End If
 
                 If h.ToLower().StartsWith(DEVICE_CMD.ToLower()) Then
-                    ModGlobals.gForceDeviceID = CInt(h.Remove(0, DEVICE_CMD.Length))
+                    ModGlobals.gForceDeviceID = CInt(Val(h.Remove(0, DEVICE_CMD.Length)))
                     ModGlobals.applicationMode = PublicEnums.AppMode.appMode_IDE
                 End If
 
