@@ -13,32 +13,32 @@ Partial Class test
         Me.Panel1 = New System.Windows.Forms.Panel()
         Me.TextBox1 = New System.Windows.Forms.TextBox()
         Me.Label1 = New System.Windows.Forms.Label()
-        Me.Timer1 = New System.Windows.Forms.Timer(Me.components)
+        Me.tmrAdminCheck = New System.Windows.Forms.Timer(Me.components)
         Me.ContextMenuStrip1 = New System.Windows.Forms.ContextMenuStrip(Me.components)
-        Me.ToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuShowAddressBar = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripSeparator4 = New System.Windows.Forms.ToolStripSeparator()
         Me.mnuBack = New System.Windows.Forms.ToolStripMenuItem()
         Me.mnuForward = New System.Windows.Forms.ToolStripMenuItem()
         Me.mnuReload = New System.Windows.Forms.ToolStripMenuItem()
-        Me.ToolStripMenuItem7 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuReloadStartPage = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripSeparator1 = New System.Windows.Forms.ToolStripSeparator()
-        Me.ToolStripMenuItem8 = New System.Windows.Forms.ToolStripMenuItem()
-        Me.ToolStripMenuItem9 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuRestart = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuClearCache = New System.Windows.Forms.ToolStripMenuItem()
         Me.mnuPrint = New System.Windows.Forms.ToolStripMenuItem()
-        Me.ToolStripMenuItem10 = New System.Windows.Forms.ToolStripMenuItem()
-        Me.ToolStripMenuItem5 = New System.Windows.Forms.ToolStripMenuItem()
-        Me.ToolStripMenuItem3 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuSaveScreenShot = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuViewSource = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuEditPage = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripSeparator3 = New System.Windows.Forms.ToolStripSeparator()
         Me.mnuSimulate = New System.Windows.Forms.ToolStripMenuItem()
         Me.mnuNewInstance = New System.Windows.Forms.ToolStripMenuItem()
-        Me.ToolStripMenuItem4 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuChromeDisplayMode = New System.Windows.Forms.ToolStripMenuItem()
         Me.ShowAllChromeToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ShowCompactChromeToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.NoChromeFullScreenToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.ToolStripMenuItem6 = New System.Windows.Forms.ToolStripMenuItem()
-        Me.ToolStripMenuItem2 = New System.Windows.Forms.ToolStripMenuItem()
-        Me.ToolStripMenuItem12 = New System.Windows.Forms.ToolStripMenuItem()
-        Me.ToolStripMenuItem11 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuRotate = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuRotateAll = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuFullScreenDesktop = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuGeolocation = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripSeparator2 = New System.Windows.Forms.ToolStripSeparator()
         Me.ShowDeveloperToolsToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.InspectElementMenuItem = New System.Windows.Forms.ToolStripMenuItem()
@@ -50,7 +50,7 @@ Partial Class test
         Me.ToolStripSeparator6 = New System.Windows.Forms.ToolStripSeparator()
         Me.CloseToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.OpenFileDialog1 = New System.Windows.Forms.OpenFileDialog()
-        Me.Timer2 = New System.Windows.Forms.Timer(Me.components)
+        Me.tmrStartup = New System.Windows.Forms.Timer(Me.components)
         Me.SaveFileDialog1 = New System.Windows.Forms.SaveFileDialog()
         Me.pnlWebHost.SuspendLayout()
         Me.Panel1.SuspendLayout()
@@ -119,23 +119,23 @@ Partial Class test
         Me.Label1.Text = "Browser Chrome"
         Me.Label1.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         '
-        'Timer1
+        'tmrAdminCheck
         '
-        Me.Timer1.Interval = 50
+        Me.tmrAdminCheck.Interval = 50
         '
         'ContextMenuStrip1
         '
-        Me.ContextMenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripMenuItem1, Me.ToolStripSeparator4, Me.mnuBack, Me.mnuForward, Me.mnuReload, Me.ToolStripMenuItem7, Me.ToolStripSeparator1, Me.ToolStripMenuItem8, Me.ToolStripMenuItem9, Me.mnuPrint, Me.ToolStripMenuItem10, Me.ToolStripMenuItem5, Me.ToolStripMenuItem3, Me.ToolStripSeparator3, Me.mnuSimulate, Me.mnuNewInstance, Me.ToolStripMenuItem4, Me.ToolStripMenuItem6, Me.ToolStripMenuItem2, Me.ToolStripMenuItem12, Me.ToolStripMenuItem11, Me.ToolStripSeparator2, Me.ShowDeveloperToolsToolStripMenuItem, Me.InspectElementMenuItem, Me.FindMenuItem, Me.ToolStripSeparator5, Me.BrowserRuntimeSettingsToolStripMenuItem, Me.ToolStripSeparator7, Me.HTML5AssistSettingsToolStripMenuItem, Me.ToolStripSeparator6, Me.CloseToolStripMenuItem})
+        Me.ContextMenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuShowAddressBar, Me.ToolStripSeparator4, Me.mnuBack, Me.mnuForward, Me.mnuReload, Me.mnuReloadStartPage, Me.ToolStripSeparator1, Me.mnuRestart, Me.mnuClearCache, Me.mnuPrint, Me.mnuSaveScreenShot, Me.mnuViewSource, Me.mnuEditPage, Me.ToolStripSeparator3, Me.mnuSimulate, Me.mnuNewInstance, Me.mnuChromeDisplayMode, Me.mnuRotate, Me.mnuRotateAll, Me.mnuFullScreenDesktop, Me.mnuGeolocation, Me.ToolStripSeparator2, Me.ShowDeveloperToolsToolStripMenuItem, Me.InspectElementMenuItem, Me.FindMenuItem, Me.ToolStripSeparator5, Me.BrowserRuntimeSettingsToolStripMenuItem, Me.ToolStripSeparator7, Me.HTML5AssistSettingsToolStripMenuItem, Me.ToolStripSeparator6, Me.CloseToolStripMenuItem})
         Me.ContextMenuStrip1.Name = "ContextMenuStrip1"
         Me.ContextMenuStrip1.Size = New System.Drawing.Size(510, 596)
         Me.ContextMenuStrip1.Text = "HTML5.Assist()"
         '
-        'ToolStripMenuItem1
+        'mnuShowAddressBar
         '
-        Me.ToolStripMenuItem1.Name = "ToolStripMenuItem1"
-        Me.ToolStripMenuItem1.ShortcutKeyDisplayString = "Alt+D"
-        Me.ToolStripMenuItem1.Size = New System.Drawing.Size(509, 22)
-        Me.ToolStripMenuItem1.Text = "Show address bar"
+        Me.mnuShowAddressBar.Name = "mnuShowAddressBar"
+        Me.mnuShowAddressBar.ShortcutKeyDisplayString = "Alt+D"
+        Me.mnuShowAddressBar.Size = New System.Drawing.Size(509, 22)
+        Me.mnuShowAddressBar.Text = "Show address bar"
         '
         'ToolStripSeparator4
         '
@@ -163,29 +163,29 @@ Partial Class test
         Me.mnuReload.Size = New System.Drawing.Size(509, 22)
         Me.mnuReload.Text = "Reload"
         '
-        'ToolStripMenuItem7
+        'mnuReloadStartPage
         '
-        Me.ToolStripMenuItem7.Name = "ToolStripMenuItem7"
-        Me.ToolStripMenuItem7.ShortcutKeyDisplayString = "Ctrl+Shift+F5"
-        Me.ToolStripMenuItem7.Size = New System.Drawing.Size(509, 22)
-        Me.ToolStripMenuItem7.Text = "Reload project start page"
+        Me.mnuReloadStartPage.Name = "mnuReloadStartPage"
+        Me.mnuReloadStartPage.ShortcutKeyDisplayString = "Ctrl+Shift+F5"
+        Me.mnuReloadStartPage.Size = New System.Drawing.Size(509, 22)
+        Me.mnuReloadStartPage.Text = "Reload project start page"
         '
         'ToolStripSeparator1
         '
         Me.ToolStripSeparator1.Name = "ToolStripSeparator1"
         Me.ToolStripSeparator1.Size = New System.Drawing.Size(506, 6)
         '
-        'ToolStripMenuItem8
+        'mnuRestart
         '
-        Me.ToolStripMenuItem8.Name = "ToolStripMenuItem8"
-        Me.ToolStripMenuItem8.Size = New System.Drawing.Size(509, 22)
-        Me.ToolStripMenuItem8.Text = "Restart simulator"
+        Me.mnuRestart.Name = "mnuRestart"
+        Me.mnuRestart.Size = New System.Drawing.Size(509, 22)
+        Me.mnuRestart.Text = "Restart simulator"
         '
-        'ToolStripMenuItem9
+        'mnuClearCache
         '
-        Me.ToolStripMenuItem9.Name = "ToolStripMenuItem9"
-        Me.ToolStripMenuItem9.Size = New System.Drawing.Size(509, 22)
-        Me.ToolStripMenuItem9.Text = "Clear cache (Requires automated simulator restart)"
+        Me.mnuClearCache.Name = "mnuClearCache"
+        Me.mnuClearCache.Size = New System.Drawing.Size(509, 22)
+        Me.mnuClearCache.Text = "Clear cache (Requires automated simulator restart)"
         '
         'mnuPrint
         '
@@ -194,25 +194,25 @@ Partial Class test
         Me.mnuPrint.Size = New System.Drawing.Size(509, 22)
         Me.mnuPrint.Text = "Print..."
         '
-        'ToolStripMenuItem10
+        'mnuSaveScreenShot
         '
-        Me.ToolStripMenuItem10.Name = "ToolStripMenuItem10"
-        Me.ToolStripMenuItem10.ShortcutKeyDisplayString = "Ctrl+Shift+P"
-        Me.ToolStripMenuItem10.Size = New System.Drawing.Size(509, 22)
-        Me.ToolStripMenuItem10.Text = "Save screen shot"
+        Me.mnuSaveScreenShot.Name = "mnuSaveScreenShot"
+        Me.mnuSaveScreenShot.ShortcutKeyDisplayString = "Ctrl+Shift+P"
+        Me.mnuSaveScreenShot.Size = New System.Drawing.Size(509, 22)
+        Me.mnuSaveScreenShot.Text = "Save screen shot"
         '
-        'ToolStripMenuItem5
+        'mnuViewSource
         '
-        Me.ToolStripMenuItem5.Name = "ToolStripMenuItem5"
-        Me.ToolStripMenuItem5.Size = New System.Drawing.Size(509, 22)
-        Me.ToolStripMenuItem5.Text = "View page source"
+        Me.mnuViewSource.Name = "mnuViewSource"
+        Me.mnuViewSource.Size = New System.Drawing.Size(509, 22)
+        Me.mnuViewSource.Text = "View page source"
         '
-        'ToolStripMenuItem3
+        'mnuEditPage
         '
-        Me.ToolStripMenuItem3.Name = "ToolStripMenuItem3"
-        Me.ToolStripMenuItem3.ShortcutKeyDisplayString = "Ctrl+Shift+E"
-        Me.ToolStripMenuItem3.Size = New System.Drawing.Size(509, 22)
-        Me.ToolStripMenuItem3.Text = "Edit Page"
+        Me.mnuEditPage.Name = "mnuEditPage"
+        Me.mnuEditPage.ShortcutKeyDisplayString = "Ctrl+Shift+E"
+        Me.mnuEditPage.Size = New System.Drawing.Size(509, 22)
+        Me.mnuEditPage.Text = "Edit Page"
         '
         'ToolStripSeparator3
         '
@@ -231,12 +231,12 @@ Partial Class test
         Me.mnuNewInstance.Size = New System.Drawing.Size(509, 22)
         Me.mnuNewInstance.Text = "New linked instance"
         '
-        'ToolStripMenuItem4
+        'mnuChromeDisplayMode
         '
-        Me.ToolStripMenuItem4.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ShowAllChromeToolStripMenuItem, Me.ShowCompactChromeToolStripMenuItem, Me.NoChromeFullScreenToolStripMenuItem})
-        Me.ToolStripMenuItem4.Name = "ToolStripMenuItem4"
-        Me.ToolStripMenuItem4.Size = New System.Drawing.Size(509, 22)
-        Me.ToolStripMenuItem4.Text = "Browser chrome display mode"
+        Me.mnuChromeDisplayMode.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ShowAllChromeToolStripMenuItem, Me.ShowCompactChromeToolStripMenuItem, Me.NoChromeFullScreenToolStripMenuItem})
+        Me.mnuChromeDisplayMode.Name = "mnuChromeDisplayMode"
+        Me.mnuChromeDisplayMode.Size = New System.Drawing.Size(509, 22)
+        Me.mnuChromeDisplayMode.Text = "Browser chrome display mode"
         '
         'ShowAllChromeToolStripMenuItem
         '
@@ -261,32 +261,32 @@ Partial Class test
         Me.NoChromeFullScreenToolStripMenuItem.Size = New System.Drawing.Size(280, 22)
         Me.NoChromeFullScreenToolStripMenuItem.Text = "No chrome (Full Screen)"
         '
-        'ToolStripMenuItem6
+        'mnuRotate
         '
-        Me.ToolStripMenuItem6.Name = "ToolStripMenuItem6"
-        Me.ToolStripMenuItem6.ShortcutKeyDisplayString = "Ctrl+Right, Ctrl-Left"
-        Me.ToolStripMenuItem6.Size = New System.Drawing.Size(509, 22)
-        Me.ToolStripMenuItem6.Text = "Rotate 90 degrees (This simulator)"
+        Me.mnuRotate.Name = "mnuRotate"
+        Me.mnuRotate.ShortcutKeyDisplayString = "Ctrl+Right, Ctrl-Left"
+        Me.mnuRotate.Size = New System.Drawing.Size(509, 22)
+        Me.mnuRotate.Text = "Rotate 90 degrees (This simulator)"
         '
-        'ToolStripMenuItem2
+        'mnuRotateAll
         '
-        Me.ToolStripMenuItem2.Name = "ToolStripMenuItem2"
-        Me.ToolStripMenuItem2.ShortcutKeyDisplayString = "Ctrl+Shift+Right, Ctrl+Shift+Left"
-        Me.ToolStripMenuItem2.Size = New System.Drawing.Size(509, 22)
-        Me.ToolStripMenuItem2.Text = "Rotate 90 degress (This and all linked simulators)"
+        Me.mnuRotateAll.Name = "mnuRotateAll"
+        Me.mnuRotateAll.ShortcutKeyDisplayString = "Ctrl+Shift+Right, Ctrl+Shift+Left"
+        Me.mnuRotateAll.Size = New System.Drawing.Size(509, 22)
+        Me.mnuRotateAll.Text = "Rotate 90 degress (This and all linked simulators)"
         '
-        'ToolStripMenuItem12
+        'mnuFullScreenDesktop
         '
-        Me.ToolStripMenuItem12.Name = "ToolStripMenuItem12"
-        Me.ToolStripMenuItem12.ShortcutKeyDisplayString = "F11"
-        Me.ToolStripMenuItem12.Size = New System.Drawing.Size(509, 22)
-        Me.ToolStripMenuItem12.Text = "Toggle full screen desktop mode"
+        Me.mnuFullScreenDesktop.Name = "mnuFullScreenDesktop"
+        Me.mnuFullScreenDesktop.ShortcutKeyDisplayString = "F11"
+        Me.mnuFullScreenDesktop.Size = New System.Drawing.Size(509, 22)
+        Me.mnuFullScreenDesktop.Text = "Toggle full screen desktop mode"
         '
-        'ToolStripMenuItem11
+        'mnuGeolocation
         '
-        Me.ToolStripMenuItem11.Name = "ToolStripMenuItem11"
-        Me.ToolStripMenuItem11.Size = New System.Drawing.Size(509, 22)
-        Me.ToolStripMenuItem11.Text = "Geolocation coordinates..."
+        Me.mnuGeolocation.Name = "mnuGeolocation"
+        Me.mnuGeolocation.Size = New System.Drawing.Size(509, 22)
+        Me.mnuGeolocation.Text = "Geolocation coordinates..."
         '
         'ToolStripSeparator2
         '
@@ -377,9 +377,9 @@ Partial Class test
     Friend WithEvents pnlWebHost As System.Windows.Forms.Panel
     Friend WithEvents PlumCEFBrowser1 As Electrichromium1916.PlumCEFBrowser
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
-    Friend WithEvents Timer1 As System.Windows.Forms.Timer
+    Friend WithEvents tmrAdminCheck As System.Windows.Forms.Timer
     Friend WithEvents ContextMenuStrip1 As System.Windows.Forms.ContextMenuStrip
-    Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuShowAddressBar As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripSeparator4 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents mnuBack As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuForward As System.Windows.Forms.ToolStripMenuItem

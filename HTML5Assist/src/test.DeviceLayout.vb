@@ -531,7 +531,7 @@ Partial Public Class test
 
     End Sub
 
-    Private Sub ToolStripMenuItem6_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem6.Click
+    Private Sub mnuRotate_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuRotate.Click
         doRotate90(False)
     End Sub
 
@@ -654,47 +654,47 @@ Partial Public Class test
     Private Sub updateMenuItemStates()
         ShowDeveloperToolsToolStripMenuItem.Enabled = Not _devToolsActive
         InspectElementMenuItem.Enabled = Not _devToolsActive
-        ToolStripMenuItem12.Enabled = _desktopBrowserMode
+        mnuFullScreenDesktop.Enabled = _desktopBrowserMode
 
         If isMainInstance() Then
-            ToolStripMenuItem11.Enabled = (Val(dataAccess.getProjectPref(_thisProject.guid, "geo", "1")) = 1)
+            mnuGeolocation.Enabled = (Val(dataAccess.getProjectPref(_thisProject.guid, "geo", "1")) = 1)
         Else
-            ToolStripMenuItem11.Enabled = False
+            mnuGeolocation.Enabled = False
         End If
 
-        ToolStripMenuItem1.Enabled = True
+        mnuShowAddressBar.Enabled = True
 
         If PlumCEFBrowser1.url IsNot Nothing Then
-            ToolStripMenuItem3.Enabled = PlumCEFBrowser1 IsNot Nothing AndAlso PlumCEFBrowser1.url.StartsWith("file:") AndAlso _codeEditor.Length > 0
+            mnuEditPage.Enabled = PlumCEFBrowser1 IsNot Nothing AndAlso PlumCEFBrowser1.url.StartsWith("file:") AndAlso _codeEditor.Length > 0
         Else
-            ToolStripMenuItem3.Enabled = False
+            mnuEditPage.Enabled = False
         End If
-        ToolStripMenuItem4.Enabled = True
+        mnuChromeDisplayMode.Enabled = True
 
         If isMainInstance() AndAlso _projectStartPageFullPath.Length > 0 Then
-            ToolStripMenuItem7.Enabled = True
+            mnuReloadStartPage.Enabled = True
         Else
-            ToolStripMenuItem7.Enabled = False
+            mnuReloadStartPage.Enabled = False
         End If
 
         ShowCompactChromeToolStripMenuItem.Enabled = Not _desktopBrowserMode AndAlso Not resizableDesktopBrowserMode()
 
         If Not isMainInstance() Then
             mnuNewInstance.Enabled = False
-            ToolStripMenuItem8.Enabled = False
-            ToolStripMenuItem9.Enabled = False
+            mnuRestart.Enabled = False
+            mnuClearCache.Enabled = False
             BrowserRuntimeSettingsToolStripMenuItem.Enabled = False
         End If
 
         If _desktopBrowserMode Then
-            ToolStripMenuItem6.Enabled = False
-            ToolStripMenuItem2.Enabled = False
+            mnuRotate.Enabled = False
+            mnuRotateAll.Enabled = False
         Else
-            ToolStripMenuItem6.Enabled = True
+            mnuRotate.Enabled = True
             If _linkedInstances > 0 Then
-                ToolStripMenuItem2.Enabled = True
+                mnuRotateAll.Enabled = True
             Else
-                ToolStripMenuItem2.Enabled = False
+                mnuRotateAll.Enabled = False
             End If
         End If
 
@@ -718,7 +718,7 @@ Partial Public Class test
         PlumCEFBrowser1.executeJavaScriptAsync("window.print();")
     End Sub
 
-    Private Sub ToolStripMenuItem1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem1.Click
+    Private Sub mnuShowAddressBar_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuShowAddressBar.Click
         doShowAddressBar()
     End Sub
 
@@ -775,18 +775,18 @@ Partial Public Class test
     Private Sub safeCloseApp()
         On Error Resume Next
 
-        Timer1.Enabled = False
+        tmrAdminCheck.Enabled = False
         My.Application.DoEvents()
 
         Me.Close()
         End
     End Sub
 
-    Private Sub ToolStripMenuItem2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem2.Click
+    Private Sub mnuRotateAll_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuRotateAll.Click
         doRotate90(isMainInstance)
     End Sub
 
-    Private Sub ToolStripMenuItem5_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem5.Click
+    Private Sub mnuViewSource_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuViewSource.Click
         PlumCEFBrowser1.viewSource()
     End Sub
 
@@ -813,7 +813,7 @@ Partial Public Class test
         Return False
     End Function
 
-    Private Sub ToolStripMenuItem3_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem3.Click
+    Private Sub mnuEditPage_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuEditPage.Click
         Try
             If _codeEditor.Length > 0 Then
                 Dim path As String = New Uri(PlumCEFBrowser1.url).LocalPath

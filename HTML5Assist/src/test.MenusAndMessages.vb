@@ -38,9 +38,9 @@ Partial Public Class test
     ''' One-shot startup timer. Shrinking and regrowing the form by one pixel forces a resize, so
     ''' the embedded browser picks up its real size before it is docked to fill.
     ''' </summary>
-    Private Sub Timer2_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer2.Tick
+    Private Sub tmrStartup_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrStartup.Tick
 
-        Timer2.Enabled = False
+        tmrStartup.Enabled = False
 
         PlumCEFBrowser1.RefreshWindowDimensions()
         Me.Width = Me.Width - 1
@@ -110,18 +110,18 @@ Partial Public Class test
 
     End Sub
 
-    Private Sub ToolStripMenuItem7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem7.Click
+    Private Sub mnuReloadStartPage_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuReloadStartPage.Click
         reloadStartPage()
     End Sub
 
-    Private Sub ToolStripMenuItem8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem8.Click
+    Private Sub mnuRestart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuRestart.Click
         _restartingAChildSimulator = True
         Me.Close()
         sendGlobalMessage("restart")
         End
     End Sub
 
-    Private Sub ToolStripMenuItem9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem9.Click
+    Private Sub mnuClearCache_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuClearCache.Click
         _restartingAChildSimulator = True
         Me.Close()
         sendGlobalMessage("restart_clear")
@@ -242,7 +242,7 @@ Partial Public Class test
 
     End Sub
 
-    Private Sub ToolStripMenuItem10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem10.Click
+    Private Sub mnuSaveScreenShot_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSaveScreenShot.Click
         doSaveScreenShot()
     End Sub
 
@@ -271,7 +271,7 @@ Partial Public Class test
         TextBox1.Focus()
     End Sub
 
-    Private Sub ToolStripMenuItem11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem11.Click
+    Private Sub mnuGeolocation_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuGeolocation.Click
         _mapForm = New frmMap
         _mapForm.parentSimulator = Me
         If (Not _thisProject Is Nothing) AndAlso (applicationMode = AppMode.appMode_IDE) Then
@@ -563,7 +563,7 @@ Partial Public Class test
 
 #Region "IDE DevicetoolStrip Menu"
 
-    Private Sub ToolStripMenuItem12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem12.Click
+    Private Sub mnuFullScreenDesktop_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFullScreenDesktop.Click
         doToggleFullScreenDesktop()
     End Sub
 
@@ -783,7 +783,7 @@ Partial Public Class test
                 ' The main instance ignores "close". Children end their process at once.
                 If (command = "close") Then
                     If Not isMainInstance Then
-                        Timer1.Enabled = False
+                        tmrAdminCheck.Enabled = False
                         Me.Close()
                         End
                     End If
@@ -803,7 +803,7 @@ Partial Public Class test
 
 #Region "Dev Tools"
 
-    Private Sub ToolStripMenuItem13_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InspectElementMenuItem.Click
+    Private Sub InspectElementMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InspectElementMenuItem.Click
 
         ' Uses the coordinates saved when the context menu was opened.
         doShowDevToolsInspectElement(_contextMenuX, _contextMenuY)

@@ -36,7 +36,7 @@ Partial Public Class test
             End If
             pnlWebHost.Dock = DockStyle.Fill
             PlumCEFBrowser1.Navigate("res://chrome.html")
-            Timer2.Enabled = True
+            tmrStartup.Enabled = True
             Exit Sub
         End If
 
@@ -44,7 +44,7 @@ Partial Public Class test
         If isMainInstance() Then
             sendGlobalMessage("simulatorActive")
             sendGlobalMessage("isAdminRunning")
-            Timer1.Enabled = True
+            tmrAdminCheck.Enabled = True
         Else
             sendProcessMessage("child_open")
         End If
@@ -57,7 +57,7 @@ Partial Public Class test
         End If
 
         Me.BeginInvoke(New InstallFileSystemWatchersDelegate(AddressOf installFileSystemWatchers))
-        Timer2.Enabled = True
+        tmrStartup.Enabled = True
 
         Dim mostRecent As String = dataAccess.getProjectPref(_thisProject.guid, "mostRecentPage", "")
         If gForceURL.Length > 0 Then
@@ -155,13 +155,13 @@ Partial Public Class test
     ''' <summary>
     ''' Waits for an admin to answer isAdminRunning; when none does, starts the helper.
     ''' </summary>
-    Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Timer1.Tick
+    Private Sub tmrAdminCheck_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tmrAdminCheck.Tick
         Static waited As Integer = 0
-        waited += Timer1.Interval
+        waited += tmrAdminCheck.Interval
         If _adminFound Then
-            Timer1.Enabled = False
+            tmrAdminCheck.Enabled = False
         ElseIf waited >= 2000 Then
-            Timer1.Enabled = False
+            tmrAdminCheck.Enabled = False
             Process.Start(IO.Path.Combine(My.Application.Info.DirectoryPath, "HTML5Assist.exe"), My.MyApplication.ADD_GUID & _thisProject.guid & " " & My.MyApplication.SIMULATOR_PROCESS_ID & Process.GetCurrentProcess.Id)
         End If
     End Sub
@@ -171,7 +171,7 @@ Partial Public Class test
     ''' is restarting; a linked instance says goodbye. The admin window closes every simulator.
     ''' </summary>
     Private Sub test_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
-        Timer1.Enabled = False
+        tmrAdminCheck.Enabled = False
         _stopListening = True
         If applicationMode = AppMode.appMode_IDE Then
             If isMainInstance() Then
@@ -281,20 +281,20 @@ Partial Public Class test
         If (keyEvent.Modifiers And CefEventFlags.AltDown) <> 0 Then key = key Or Keys.Alt
         Dim item As ToolStripMenuItem
         Select Case key
-            Case Keys.Alt Or Keys.D : item = ToolStripMenuItem1
+            Case Keys.Alt Or Keys.D : item = mnuShowAddressBar
             Case Keys.Back : item = mnuBack
             Case Keys.Shift Or Keys.Back : item = mnuForward
             Case Keys.F5 : item = mnuReload
-            Case Keys.Control Or Keys.Shift Or Keys.F5 : item = ToolStripMenuItem7
+            Case Keys.Control Or Keys.Shift Or Keys.F5 : item = mnuReloadStartPage
             Case Keys.Control Or Keys.P : item = mnuPrint
-            Case Keys.Control Or Keys.Shift Or Keys.P : item = ToolStripMenuItem10
-            Case Keys.Control Or Keys.Shift Or Keys.E : item = ToolStripMenuItem3
+            Case Keys.Control Or Keys.Shift Or Keys.P : item = mnuSaveScreenShot
+            Case Keys.Control Or Keys.Shift Or Keys.E : item = mnuEditPage
             Case Keys.Control Or Keys.Shift Or Keys.F1 : item = ShowAllChromeToolStripMenuItem
             Case Keys.Control Or Keys.Shift Or Keys.F2 : item = ShowCompactChromeToolStripMenuItem
             Case Keys.Control Or Keys.Shift Or Keys.F3 : item = NoChromeFullScreenToolStripMenuItem
-            Case Keys.Control Or Keys.Right, Keys.Control Or Keys.Left : item = ToolStripMenuItem6
-            Case Keys.Control Or Keys.Shift Or Keys.Right, Keys.Control Or Keys.Shift Or Keys.Left : item = ToolStripMenuItem2
-            Case Keys.F11 : item = ToolStripMenuItem12
+            Case Keys.Control Or Keys.Right, Keys.Control Or Keys.Left : item = mnuRotate
+            Case Keys.Control Or Keys.Shift Or Keys.Right, Keys.Control Or Keys.Shift Or Keys.Left : item = mnuRotateAll
+            Case Keys.F11 : item = mnuFullScreenDesktop
             Case Keys.Control Or Keys.Shift Or Keys.C, Keys.F12 : item = ShowDeveloperToolsToolStripMenuItem
             Case Keys.Control Or Keys.F : item = FindMenuItem
             Case Keys.Alt Or Keys.F4 : item = CloseToolStripMenuItem

@@ -145,24 +145,24 @@ Partial Public Class test
     Private components As System.ComponentModel.IContainer
 
     Friend WithEvents mnuReload As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ToolStripMenuItem7 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuReloadStartPage As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
-    Friend WithEvents ToolStripMenuItem8 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ToolStripMenuItem9 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuRestart As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuClearCache As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuPrint As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ToolStripMenuItem10 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ToolStripMenuItem5 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ToolStripMenuItem3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuSaveScreenShot As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuViewSource As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuEditPage As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents mnuSimulate As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuNewInstance As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ToolStripMenuItem4 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuChromeDisplayMode As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ShowAllChromeToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ShowCompactChromeToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents NoChromeFullScreenToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ToolStripMenuItem6 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ToolStripMenuItem11 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuRotate As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuRotateAll As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuGeolocation As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents ShowDeveloperToolsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripSeparator5 As System.Windows.Forms.ToolStripSeparator
@@ -170,13 +170,13 @@ Partial Public Class test
     Friend WithEvents ToolStripSeparator6 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents HTML5AssistSettingsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
-    Friend WithEvents Timer2 As System.Windows.Forms.Timer
+    Friend WithEvents tmrStartup As System.Windows.Forms.Timer
     Friend WithEvents SaveFileDialog1 As System.Windows.Forms.SaveFileDialog
     Friend WithEvents TextBox1 As System.Windows.Forms.TextBox
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents ToolStripSeparator7 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents CloseToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ToolStripMenuItem12 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuFullScreenDesktop As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents InspectElementMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents FindMenuItem As System.Windows.Forms.ToolStripMenuItem
 #End Region

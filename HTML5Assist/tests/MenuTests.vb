@@ -12,15 +12,15 @@ Public Class LayoutMenuTests
                                        End Using
                                    End Sub)
             Dim desktop As Size = sim.Form.Size
-            sim.Click(sim.Form.ToolStripMenuItem6)
+            sim.Click(sim.Form.mnuRotate)
             Assert.Equal(desktop, sim.Form.Size)
 
             For Each id As Integer In {3, 6}
                 sim.ChooseDevice(id)
-                sim.Click(sim.Form.ToolStripMenuItem6)
+                sim.Click(sim.Form.mnuRotate)
                 Assert.Equal(New Size(760, 380), sim.Form.ClientSize)
                 Assert.Equal(New Size(640, 360), sim.Form.pnlWebHost.ClientSize)
-                sim.Click(sim.Form.ToolStripMenuItem6)
+                sim.Click(sim.Form.mnuRotate)
                 Assert.Equal(New Size(380, 760), sim.Form.ClientSize)
                 Assert.Equal(New Size(360, 640), sim.Form.pnlWebHost.ClientSize)
             Next
@@ -93,9 +93,9 @@ Public Class LayoutMenuTests
     Public Sub FullScreenDesktopFillsTheScreenAndASecondToggleRestores()
         Using sim As New Simulator
             Dim size As Size = sim.Form.Size, location As Point = sim.Form.Location, viewport As Size = sim.Form.pnlWebHost.Size
-            sim.Click(sim.Form.ToolStripMenuItem12)
+            sim.Click(sim.Form.mnuFullScreenDesktop)
             Assert.Equal(Screen.FromControl(sim.Form).Bounds, sim.Form.Bounds)
-            sim.Click(sim.Form.ToolStripMenuItem12)
+            sim.Click(sim.Form.mnuFullScreenDesktop)
             Assert.Equal(size, sim.Form.Size)
             Assert.Equal(location, sim.Form.Location)
             Assert.Equal(viewport, sim.Form.pnlWebHost.Size)
@@ -108,7 +108,7 @@ Public Class NavigationMenuTests
     <Fact>
     Public Sub TheAddressBarGoesWhereTheUserTypes()
         Using sim As New Simulator
-            sim.Click(sim.Form.ToolStripMenuItem1)
+            sim.Click(sim.Form.mnuShowAddressBar)
             Assert.True(sim.Form.TextBox1.Visible)
             sim.Form.TextBox1.Text = sim.Workspace.PageUrl("page2.html")
             GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(sim.Form.TextBox1, {New KeyEventArgs(Keys.Enter)})
@@ -142,7 +142,7 @@ Public Class NavigationMenuTests
             AddHandler sim.Form.PlumCEFBrowser1.OnCEFLoadStart, Sub(b, f) starts += 1
             sim.Click(sim.Form.mnuReload)
             Assert.True(Workspace.WaitFor(Function() starts = 1))
-            sim.Click(sim.Form.ToolStripMenuItem7)
+            sim.Click(sim.Form.mnuReloadStartPage)
             Assert.True(Workspace.WaitFor(Function() sim.Form.PlumCEFBrowser1.url = index))
 
             sim.Click(sim.Form.mnuPrint)

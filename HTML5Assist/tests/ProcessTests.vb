@@ -47,7 +47,7 @@ Public Class LinkedInstanceTests
                                                   End SyncLock
                                               End Function))
 
-                sim.Click(sim.Form.ToolStripMenuItem2)
+                sim.Click(sim.Form.mnuRotateAll)
                 Assert.True(sim.Form.Width > sim.Form.Height)
                 Assert.True(sim.Workspace.Heard(ModGlobals.gInstanceID & "^rotate"))
 

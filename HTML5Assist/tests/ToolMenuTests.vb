@@ -20,7 +20,7 @@ Public Class PageMenuTests
                                                                             Simulator.Find(Of ComboBox)(f, Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = shot
                                                                             Simulator.Find(Of Button)(f, Function(b) b.Text = "Save").PerformClick()
                                                                         End Sub)
-            sim.Click(sim.Form.ToolStripMenuItem10)
+            sim.Click(sim.Form.mnuSaveScreenShot)
             Using bmp As New Bitmap(shot)
                 Assert.Equal(sim.Form.PlumCEFBrowser1.Size, bmp.Size)
             End Using
@@ -32,7 +32,7 @@ Public Class PageMenuTests
     <Fact>
     Public Sub ViewPageSourceShowsTheCurrentPage()
         Using sim As New Simulator
-            sim.Click(sim.Form.ToolStripMenuItem5)
+            sim.Click(sim.Form.mnuViewSource)
             Dim f As Form = Application.OpenForms.Cast(Of Form).Single(Function(x) x.Text = "Source - " & sim.Workspace.PageUrl("index.html"))
             Assert.Contains("<title>Start</title>", f.Controls(0).Text)
             f.Close()
@@ -46,7 +46,7 @@ Public Class PageMenuTests
                                        edited = Path.Combine(w.Root, "edited.txt")
                                        ModGlobals.dataAccess.setGlobalPref("codeEditor", Recorder(w.Root, "editor.sh", edited))
                                    End Sub)
-            sim.Click(sim.Form.ToolStripMenuItem3)
+            sim.Click(sim.Form.mnuEditPage)
             Assert.True(Workspace.WaitFor(Function() File.Exists(edited)))
             Assert.Equal(Path.Combine(sim.Workspace.ProjectFolder, "index.html"), File.ReadAllText(edited).Trim())
         End Using
@@ -70,7 +70,7 @@ Public Class ToolMenuTests
     <Fact>
     Public Sub GeolocationShowsTheDefaultsAndSavesTheEditedCoordinates()
         Using sim As New Simulator
-            sim.Click(sim.Form.ToolStripMenuItem11)
+            sim.Click(sim.Form.mnuGeolocation)
             Dim map As frmMap = Application.OpenForms.OfType(Of frmMap).Single()
             Assert.Equal("32.87636771083993", map.txtLat.Text)
             Assert.Equal("-79.77908196425437", map.txtLon.Text)
@@ -79,7 +79,7 @@ Public Class ToolMenuTests
             map.btnSave.PerformClick()
             Assert.Equal("51.5", ModGlobals.dataAccess.getProjectPref(sim.Workspace.ProjectGuid, "lat", ""))
             Assert.Equal("-0.12", ModGlobals.dataAccess.getProjectPref(sim.Workspace.ProjectGuid, "lon", ""))
-            sim.Click(sim.Form.ToolStripMenuItem11)
+            sim.Click(sim.Form.mnuGeolocation)
             Application.OpenForms.OfType(Of frmMap).Single().btnCancel.PerformClick()
             Assert.Empty(Application.OpenForms.OfType(Of frmMap))
         End Using
