@@ -80,14 +80,13 @@ Public Class PlumCEFRenderProcessHandler
 
         Try
 
-            Select Case message.Name.ToString()
+            Select Case message.Name
 
                 Case "execjs"
 
-                    Dim retValName As String = message.Arguments.GetString(0)
-                    Dim r As String = message.Arguments.GetString(1)
+                    Dim script As String = message.Arguments.GetString(1)
 
-                    browser.GetMainFrame.ExecuteJavaScript(r, "", 0)
+                    browser.GetMainFrame.ExecuteJavaScript(script, "", 0)
 
                 Case "RemoveDOMHooks"
 
@@ -104,15 +103,14 @@ Public Class PlumCEFRenderProcessHandler
 
 
                     Dim retValName As String = message.Arguments.GetString(0)
-                    Dim r As String = message.Arguments.GetString(1)
-                    Dim ctxMngAction As Integer = message.Arguments.GetInt(2)
+                    Dim script As String = message.Arguments.GetString(1)
 
                     ' The result variable is reset first, so a failed evaluation leaves ''
                     ' instead of the previous call's result.
                     browser.GetMainFrame.ExecuteJavaScript("__epRetVal = '';", "", 0)
                     ' JSON.stringify turns the result into text, so it can be read with
-                    ' GetStringValue. For example, r = "1+2" leaves __epRetVal as "3".
-                    browser.GetMainFrame.ExecuteJavaScript("__epRetVal = JSON.stringify(eval(" & HttpUtility.JavaScriptStringEncode(r, True) & "));", "", 0)
+                    ' GetStringValue. For example, script = "1+2" leaves __epRetVal as "3".
+                    browser.GetMainFrame.ExecuteJavaScript("__epRetVal = JSON.stringify(eval(" & HttpUtility.JavaScriptStringEncode(script, True) & "));", "", 0)
 
                     Dim retvalue As CefV8Value = globalobj.GetValue("__epRetVal")
                     Dim returnvalue As String = retvalue.GetStringValue()
@@ -231,25 +229,25 @@ Public Class PlumCEFRequestHandler
 
         Dim newheaderset As New NameValueCollection ' necessary or .net stops it with an exception if we duplicate one during testing
         Dim hvalue As NameValueCollection = request.GetHeaderMap
-        Dim localized_ua = _IRequestHandler.getUserAgent()
+        Dim userAgent = _IRequestHandler.getUserAgent()
         Dim newheader As Boolean = False
 
         ' With no header map, a new collection is built. It is set on the request even when it
         ' stays empty.
         If hvalue Is Nothing Then ' pages with no headers at all, almost never happens (maybe for localhost)
             newheader = True
-            If localized_ua IsNot Nothing AndAlso localized_ua.Length > 0 Then
-                newheaderset.Add("User-Agent", localized_ua)
+            If userAgent IsNot Nothing AndAlso userAgent.Length > 0 Then
+                newheaderset.Add("User-Agent", userAgent)
             End If
         Else
-            If localized_ua IsNot Nothing AndAlso localized_ua.Length > 0 Then
+            If userAgent IsNot Nothing AndAlso userAgent.Length > 0 Then
                 ' An existing value is replaced rather than added to. NameValueCollection.Add
                 ' would append a second value under the same key, and the header would then
                 ' read "old,new".
                 If hvalue("User-Agent") IsNot Nothing Then
-                    hvalue("User-Agent") = localized_ua
+                    hvalue("User-Agent") = userAgent
                 Else
-                    hvalue.Add("User-Agent", localized_ua)
+                    hvalue.Add("User-Agent", userAgent)
                 End If
             End If
         End If

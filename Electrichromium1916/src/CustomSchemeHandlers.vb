@@ -121,12 +121,8 @@ Public Class CustomSchemeHandler_RES
 
         'Get byte array of page to pass to ReadResponse
         Dim manifestResourceNamepre As String
-        Dim sanityCheck As String
-        Dim tResult As Object
 
         manifestResourceNamepre = System.Reflection.Assembly.GetEntryAssembly.GetName.Name + "."
-        sanityCheck = Guid.NewGuid.ToString
-        tResult = New Object
 
         Using stream As Stream = System.Reflection.Assembly.GetEntryAssembly.GetManifestResourceStream(manifestResourceNamepre & pageName)
             If stream IsNot Nothing Then
@@ -211,37 +207,37 @@ Public Class CustomSchemeHandler_XHR
         response.StatusText = "OK"
         _bytesDone = 0
 
-        Dim windir As String = HttpUtility.UrlDecode(_request.Url)
-        Dim callbackDelim As String = ""
-        Dim commanderDelim As String = ""
-        Dim payloadDelim As String = ""
+        Dim url As String = HttpUtility.UrlDecode(_request.Url)
+        Dim callbackName As String = ""
+        Dim command As String = ""
+        Dim payload As String = ""
 
         Dim format As Boolean = False
 
         Dim arr() As String
 
-        arr = Split(windir, "|")
+        arr = Split(url, "|")
         If arr(1) = "JSON" Then
             format = True
-            callbackDelim = arr(2)
-            commanderDelim = arr(3)
-            payloadDelim = arr(4)
+            callbackName = arr(2)
+            command = arr(3)
+            payload = arr(4)
         Else
-            callbackDelim = arr(1)
-            commanderDelim = arr(2)
-            payloadDelim = arr(3)
+            callbackName = arr(1)
+            command = arr(2)
+            payload = arr(3)
         End If
 
         Try
             If format = False Then
                 Dim tData, rData As Dictionary(Of String, Object)
-                tData = CType(_jss.DeserializeObject(payloadDelim), Dictionary(Of String, Object))
+                tData = CType(_jss.DeserializeObject(payload), Dictionary(Of String, Object))
                 rData = New Dictionary(Of String, Object)
 
                 'Wapper to PlumCEFBrowser
                 Dim cefctrl As PlumCEFBrowser
                 cefctrl = getUserControlByBrowserID(_cefBrowser.Identifier)
-                cefctrl.callHost(commanderDelim, tData, rData)
+                cefctrl.callHost(command, tData, rData)
                 _by = System.Text.Encoding.UTF8.GetBytes(_jss.Serialize(rData))
                 responseLength = _by.Length
                 redirectUrl = ""
@@ -249,7 +245,7 @@ Public Class CustomSchemeHandler_XHR
                 Dim cefctrl As PlumCEFBrowser
                 cefctrl = getUserControlByBrowserID(_cefBrowser.Identifier)
                 Dim output As String = ""
-                cefctrl.callHostJSON(commanderDelim, arr(4), output)
+                cefctrl.callHostJSON(command, arr(4), output)
                 _by = System.Text.Encoding.UTF8.GetBytes(output)
                 responseLength = _by.Length
                 redirectUrl = ""
@@ -270,8 +266,6 @@ Public Class CustomSchemeHandler_XHR
 
     Protected Overrides Function ReadResponse(ByVal response As System.IO.Stream, ByVal bytesToRead As Integer, ByRef bytesRead As Integer, ByVal callback As CefCallback) As Boolean
         If _incomingCustomRequest = True Then
-            Dim respText As String = ""
-
             If _by IsNot Nothing Then
                 bytesToRead = Math.Min(bytesToRead, _by.Length - _bytesDone)
                 response.Write(_by, _bytesDone, bytesToRead)

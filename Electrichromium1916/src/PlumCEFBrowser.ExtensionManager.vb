@@ -15,13 +15,13 @@ Partial Public Class PlumCEFBrowser
     ''' against the Plugin.Interfaces assembly
     ''' </summary>
     Private Sub discoverPlugins()
-        Dim pathToExe As String = IO.Path.Combine(My.Application.Info.DirectoryPath, "ext")
+        Dim extFolder As String = IO.Path.Combine(My.Application.Info.DirectoryPath, "ext")
         Dim pluginAssembly As Assembly = Nothing
         Dim currentPlg As IElectricPlumExtension = Nothing
 
-        If My.Computer.FileSystem.DirectoryExists(pathToExe) = True Then
+        If My.Computer.FileSystem.DirectoryExists(extFolder) = True Then
 
-            For Each plgin As String In My.Computer.FileSystem.GetFiles(pathToExe, FileIO.SearchOption.SearchTopLevelOnly, "*.dll")
+            For Each plgin As String In My.Computer.FileSystem.GetFiles(extFolder, FileIO.SearchOption.SearchTopLevelOnly, "*.dll")
                 'next if the plug in has Interop on it... 
                 If plgin.ToLower.Contains(".interop.") Then
                     Continue For
@@ -47,7 +47,7 @@ Partial Public Class PlumCEFBrowser
                             ' Create an instance of the plug-in and associate it with the current browser window
                             currentPlg = DirectCast(pluginAssembly.CreateInstance(pluginType.FullName), IElectricPlumExtension)
                             Dim dicFunctionNames As List(Of String) = currentPlg.getFunctionNames
-                            currentPlg.init(CType(CObj(Me), IExtensionAPI))
+                            currentPlg.init(Me)
                             _dicPlugins.Add(plgin & "^" & pluginType.FullName, currentPlg)
                         End If
                     Next

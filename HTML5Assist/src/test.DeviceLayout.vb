@@ -128,8 +128,7 @@ Partial Public Class test
                 ' If the skin image is missing, the previous BackgroundImage is kept rather than
                 ' cleared.
                 If My.Computer.FileSystem.FileExists(skinPath) Then
-                    Dim bg As Bitmap
-                    bg = New Bitmap(skinPath)
+                    Dim bg As New Bitmap(skinPath)
 
                     If BackgroundImage IsNot Nothing Then BackgroundImage.Dispose()
                     BackgroundImage = bg
@@ -144,8 +143,7 @@ Partial Public Class test
 
             Dim skinPath As String = IO.Path.Combine(My.Application.Info.DirectoryPath, "skins", "bg2.png")
             If My.Computer.FileSystem.FileExists(skinPath) Then
-                Dim bg As Bitmap
-                bg = New Bitmap(skinPath)
+                Dim bg As New Bitmap(skinPath)
 
                 BackgroundImage = bg
             End If
@@ -319,11 +317,11 @@ Partial Public Class test
         ' Each setting is enabled only when the stored preference parses to exactly 1. The default
         ' "1" means a missing preference stays enabled. With no project loaded, the settings are
         ' left unchanged.
-        settings.ApplicationCache = CType(IIf(Val(dataAccess.getProjectPref(_thisProject.guid, "appCache", "1")) = 1, CefState.Enabled, CefState.Disabled), Integer)
-        settings.Databases = CType(IIf(Val(dataAccess.getProjectPref(_thisProject.guid, "localStorage", "1")) = 1, CefState.Enabled, CefState.Disabled), Integer)
-        settings.JavaScript = CType(IIf(Val(dataAccess.getProjectPref(_thisProject.guid, "javaScript", "1")) = 1, CefState.Enabled, CefState.Disabled), Integer)
-        settings.Plugins = CType(IIf(Val(dataAccess.getProjectPref(_thisProject.guid, "plugins", "1")) = 1, CefState.Enabled, CefState.Disabled), Integer)
-        settings.WebGL = CType(IIf(Val(dataAccess.getProjectPref(_thisProject.guid, "webGL", "1")) = 1, CefState.Enabled, CefState.Disabled), Integer)
+        settings.ApplicationCache = IIf(Val(dataAccess.getProjectPref(_thisProject.guid, "appCache", "1")) = 1, CefState.Enabled, CefState.Disabled)
+        settings.Databases = IIf(Val(dataAccess.getProjectPref(_thisProject.guid, "localStorage", "1")) = 1, CefState.Enabled, CefState.Disabled)
+        settings.JavaScript = IIf(Val(dataAccess.getProjectPref(_thisProject.guid, "javaScript", "1")) = 1, CefState.Enabled, CefState.Disabled)
+        settings.Plugins = IIf(Val(dataAccess.getProjectPref(_thisProject.guid, "plugins", "1")) = 1, CefState.Enabled, CefState.Disabled)
+        settings.WebGL = IIf(Val(dataAccess.getProjectPref(_thisProject.guid, "webGL", "1")) = 1, CefState.Enabled, CefState.Disabled)
 
     End Sub
 
@@ -539,16 +537,16 @@ Partial Public Class test
     ''' Rotation does nothing in desktop browser mode. Orientation is taken from the swapped window
     ''' shape, not toggled, so a square window reads as portrait.
     ''' </summary>
-    Private Sub doRotate90(ByVal broacast As Boolean, Optional ByVal reposition As Boolean = True)
+    Private Sub doRotate90(ByVal broadcast As Boolean, Optional ByVal reposition As Boolean = True)
         If _desktopBrowserMode Then
             Return
         End If
 
-        Dim oldHt As Integer = Width
-        Dim oldWidth As Integer = Height
+        Dim oldWidth As Integer = Width
+        Dim oldHt As Integer = Height
 
-        Height = oldHt
-        Width = oldWidth
+        Height = oldWidth
+        Width = oldHt
 
         If Width > Height Then
             _orientation = orientations.orient_Landscape
@@ -560,7 +558,7 @@ Partial Public Class test
             anchorPositionAfterDimensionChange(_prevWidth, _prevHt)
         End If
 
-        If broacast Then
+        If broadcast Then
             ' Linked instances of the same project receive "rotate" on the project channel (see
             ' sendProcessMessage).
             sendProcessMessage("rotate")

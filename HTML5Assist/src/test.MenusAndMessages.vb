@@ -200,13 +200,13 @@ Partial Public Class test
 
     End Sub
 
-    Private Sub doSaveScreenShot(Optional ByVal filIn As String = "")
+    Private Sub doSaveScreenShot(Optional ByVal fileName As String = "")
 
         Try
 
             ' With no path given, the user is asked for one. Cancel or an empty name ends without
             ' saving.
-            If (filIn.Length = 0) Then
+            If (fileName.Length = 0) Then
                 Dim s As New SaveFileDialog
                 s.Filter = "PNG Image|*.png"
                 s.Title = "Save Screen Shot"
@@ -223,17 +223,17 @@ Partial Public Class test
                 Do Until System.Environment.TickCount - t > 1001
                     myDoEvents(False)
                 Loop
-                filIn = s.FileName
+                fileName = s.FileName
             End If
 
             System.Threading.Thread.Sleep(100)
 
-            PlumCEFBrowser1.saveScreenShot(filIn, False)
+            PlumCEFBrowser1.saveScreenShot(fileName, False)
 
             ' Opening the saved image is on by default (preference "1").
             If (dataAccess.getGlobalPref("screenShotOpen", "1") = "1") Then
                 ' A document is not started itself under mono: the desktop's opener opens it.
-                If Environment.OSVersion.Platform = PlatformID.Unix Then System.Diagnostics.Process.Start("xdg-open", Chr(34) & filIn & Chr(34)) Else System.Diagnostics.Process.Start(filIn)
+                If Environment.OSVersion.Platform = PlatformID.Unix Then System.Diagnostics.Process.Start("xdg-open", Chr(34) & fileName & Chr(34)) Else System.Diagnostics.Process.Start(fileName)
             End If
 
         Catch ex As Exception
@@ -338,8 +338,6 @@ Partial Public Class test
         If (Me.Left + Me.Width + 32 > rightBorder) Then
             Me.Left = rightBorder - (Me.Width + 32)
         End If
-
-        Dim gp As New System.Drawing.Drawing2D.GraphicsPath
 
         Dim rgn As System.Drawing.Region
         Dim pth As System.Drawing.Drawing2D.GraphicsPath = Nothing
@@ -634,20 +632,20 @@ Partial Public Class test
     ''' ignored. Option Compare Text makes the Select Case matches case-insensitive, so
     ''' "projectCloseRestart" and "adminConsoleLoaded" still match the lowered text.
     ''' </summary>
-    Private Sub _xd_MessageReceived1(ByVal sender As Object, ByVal e As XDMessaging.XDMessageEventArgs) Handles _xd.MessageReceived
+    Private Sub _xd_MessageReceived(ByVal sender As Object, ByVal e As XDMessaging.XDMessageEventArgs) Handles _xd.MessageReceived
 
         If (_stopListening) Then
             Exit Sub
         End If
 
-        If (e.DataGram.Channel.ToString = "HTML5.Assist_Global") AndAlso (applicationMode = AppMode.appMode_ProjectAdmin) Then
+        If (e.DataGram.Channel = "HTML5.Assist_Global") AndAlso (applicationMode = AppMode.appMode_ProjectAdmin) Then
 
             ' IDE is listening for global messages about running instances
-            Dim au() As String = e.DataGram.Message.ToString.Split("^")
+            Dim au() As String = e.DataGram.Message.Split("^")
             If (au.Length < 2) Then
                 Exit Sub
             End If
-            Select Case au(1).ToString.ToLower
+            Select Case au(1).ToLower
 
                 Case "simulatorActive".ToLower
                     If Not gOpenInstances.ContainsKey(au(0)) Then
@@ -675,12 +673,12 @@ Partial Public Class test
                     System.Threading.Thread.Sleep(750)
                     myDoEvents()
                     Dim prj As HTMLAssistProject = dataAccess.loadProjectByProjectGUID(au(0))
-                    If (gOpenInstances.ContainsKey(au(0).ToString)) Then
-                        gOpenInstances.Remove(au(0).ToString)
+                    If (gOpenInstances.ContainsKey(au(0))) Then
+                        gOpenInstances.Remove(au(0))
                     End If
                     ' Sets a one-shot preference, so the relaunched instance starts with a cleared
                     ' cache.
-                    If (au(1).ToString.ToLower = "restart_clear") Then
+                    If (au(1).ToLower = "restart_clear") Then
                         dataAccess.setProjectPref(prj.guid, "clearCacheThisTime", "1")
                     End If
                     loadProjectList(False) ' load through dictionary
@@ -689,8 +687,8 @@ Partial Public Class test
 
                 Case "projectClose".ToLower
 
-                    If (gOpenInstances.ContainsKey(au(0).ToString)) Then
-                        gOpenInstances.Remove(au(0).ToString)
+                    If (gOpenInstances.ContainsKey(au(0))) Then
+                        gOpenInstances.Remove(au(0))
                     End If
                     loadProjectList(True) ' load through dictionary
 
@@ -711,13 +709,13 @@ Partial Public Class test
 
         Else
 
-            If (e.DataGram.Channel.ToString = "HTML5.Assist_Global") AndAlso (applicationMode = AppMode.appMode_IDE) Then
+            If (e.DataGram.Channel = "HTML5.Assist_Global") AndAlso (applicationMode = AppMode.appMode_IDE) Then
 
-                Dim au() As String = e.DataGram.Message.ToString.Split("^")
+                Dim au() As String = e.DataGram.Message.Split("^")
                 If (au.Length < 2) Then
                     Exit Sub
                 End If
-                Select Case au(1).ToString.ToLower
+                Select Case au(1).ToLower
 
                     ' _stopListening is set first so no later message is handled while closing.
                     ' Invoke runs safeCloseApp on the form's own thread.
@@ -745,7 +743,7 @@ Partial Public Class test
             ' Every non-admin message reaches this point unless a case above exited, including
             ' messages on other channels.
             Dim command As String = ""
-            Dim a() As String = e.DataGram.Message.ToString.Split("^")
+            Dim a() As String = e.DataGram.Message.Split("^")
             If (a.Length < 2) Then
                 Exit Sub
             End If
@@ -753,7 +751,7 @@ Partial Public Class test
             ' its own broadcasts.
             If (a(0) <> gInstanceID) Then
 
-                command = a(1).ToString.ToLower
+                command = a(1).ToLower
 
                 ' Only the main instance keeps the count of linked child simulators.
                 If (isMainInstance()) Then
@@ -772,10 +770,10 @@ Partial Public Class test
                 ' suppress flag keeps this navigation from being broadcast again, which would
                 ' bounce between instances.
                 If (command.Contains("|nav|")) Then
-                    Dim che As String = a(1).Replace("|nav|", "")
-                    If (che <> PlumCEFBrowser1.url) Then
+                    Dim navUrl As String = a(1).Replace("|nav|", "")
+                    If (navUrl <> PlumCEFBrowser1.url) Then
                         _supressBroadcastingNavigateMessage = True
-                        doNav(che)
+                        doNav(navUrl)
                     End If
                     Exit Sub
                 End If
