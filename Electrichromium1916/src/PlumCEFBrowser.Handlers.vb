@@ -489,7 +489,7 @@ Partial Public Class PlumCEFBrowser
         If handled Then Return True
 
         Using f As New frmAuth
-            f.Label3.Text = host & ":" & port & " asks for a user name and password." & vbCrLf & "The server says: " & realm
+            f.lblMessage.Text = host & ":" & port & " asks for a user name and password." & vbCrLf & "The server says: " & realm
             f.ShowDialog()
             If String.IsNullOrEmpty(f.user) Then
                 callback.Cancel()

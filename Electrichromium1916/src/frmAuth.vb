@@ -2,13 +2,13 @@ Public Class frmAuth
     Property user As String
     Property password As String
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
-        user = TextBox1.Text
-        password = TextBox2.Text
+    Private Sub btnLogIn_Click(sender As Object, e As EventArgs) Handles btnLogIn.Click
+        user = txtUser.Text
+        password = txtPassword.Text
         Me.Close()
     End Sub
 
-    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
+    Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
         user = ""
         password = ""
         Me.Close()

@@ -143,10 +143,10 @@ Public Class AuthTests
                                Dim f As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Name = "frmAuth" AndAlso x.Visible)
                                If f Is Nothing Then Return
                                t.Stop()
-                               seen.Add(f.Controls("Label3").Text)
-                               f.Controls("TextBox1").Text = user
-                               f.Controls("TextBox2").Text = "secret"
-                               CType(f.Controls(If(cancel, "Button2", "Button1")), Button).PerformClick()
+                               seen.Add(f.Controls("lblMessage").Text)
+                               f.Controls("txtUser").Text = user
+                               f.Controls("txtPassword").Text = "secret"
+                               CType(f.Controls(If(cancel, "btnCancel", "btnLogIn")), Button).PerformClick()
                            End Sub
         t.Start()
     End Sub
