@@ -138,7 +138,7 @@ Public Class CustomSchemeHandler_RES
     Protected Overrides Sub GetResponseHeaders(ByVal response As CefResponse, ByRef responseLength As Long, ByRef redirectUrl As String)
         If _by IsNot Nothing Then
             response.Status = 200
-            response.MimeType = setMimeType(_request.Url)
+            response.MimeType = getMimeType(_request.Url)
             response.StatusText = "OK"
 
             _bytesDone = 0 'Reset bytes transmitted to zero... This function is apparently called before each read...
@@ -230,15 +230,15 @@ Public Class CustomSchemeHandler_XHR
 
         Try
             If format = False Then
-                Dim tData, rData As Dictionary(Of String, Object)
-                tData = CType(_jss.DeserializeObject(payload), Dictionary(Of String, Object))
-                rData = New Dictionary(Of String, Object)
+                Dim argsIn, argsOut As Dictionary(Of String, Object)
+                argsIn = CType(_jss.DeserializeObject(payload), Dictionary(Of String, Object))
+                argsOut = New Dictionary(Of String, Object)
 
                 'Wapper to PlumCEFBrowser
                 Dim cefctrl As PlumCEFBrowser
                 cefctrl = getUserControlByBrowserID(_cefBrowser.Identifier)
-                cefctrl.callHost(command, tData, rData)
-                _by = System.Text.Encoding.UTF8.GetBytes(_jss.Serialize(rData))
+                cefctrl.callHost(command, argsIn, argsOut)
+                _by = System.Text.Encoding.UTF8.GetBytes(_jss.Serialize(argsOut))
                 responseLength = _by.Length
                 redirectUrl = ""
             Else

@@ -93,7 +93,7 @@ Partial Public Class PlumCEFBrowser
     Dim _epObj As CefV8Value
     Dim _marshalFunction As CefV8Value
     Dim _retValOnWindow As CefV8Value
-    Dim _cefBrowserInstance As CefV8Value
+    Dim _browserIDValue As CefV8Value
     Dim _devToolsMode As Boolean
 
     Dim _singleProcessMode As Boolean

@@ -430,7 +430,7 @@ Public Module PlumCEFGlobals
     ''' <summary>
     ''' The MIME type for the extension of the url's path; text/html when it has none that is known.
     ''' </summary>
-    Public Function setMimeType(ByVal url As String) As String
+    Public Function getMimeType(ByVal url As String) As String
         Dim path As String = Split(Split(url, "?")(0), "#")(0)
         Select Case IO.Path.GetExtension(path).ToLower
             Case ".css" : Return "text/css"
