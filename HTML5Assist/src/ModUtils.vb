@@ -157,7 +157,7 @@ Module ModUtils
                 Dim node = doc.SelectSingleNode("//BrowserInfo")
                 ' When no BrowserInfo node exists the file is saved unchanged and True is
                 ' returned.
-                If node IsNot Nothing Then node.AppendChild(addIntegrationOption(doc, p.name & " (HTML5Assist)", "/GUID=" & p.guid))
+                If node IsNot Nothing Then node.AppendChild(addIntegrationOption(doc, p.name & " (HTML5Assist)", My.MyApplication.LAUNCH_CMD & p.guid))
 
                 doc.Save(fn)
                 Return True
@@ -192,7 +192,7 @@ Module ModUtils
                 Next
 
                 Dim node = doc.SelectSingleNode("//BrowserInfo")
-                If node IsNot Nothing Then node.AppendChild(addIntegrationOption(doc, p.name & " (HTML5Assist)", "/GUID=" & p.guid))
+                If node IsNot Nothing Then node.AppendChild(addIntegrationOption(doc, p.name & " (HTML5Assist)", My.MyApplication.LAUNCH_CMD & p.guid))
 
                 doc.Save(fn)
             End If
@@ -223,7 +223,7 @@ Module ModUtils
                 Next
 
                 Dim node = doc.SelectSingleNode("//BrowserInfo")
-                If node IsNot Nothing Then node.AppendChild(addIntegrationOption(doc, p.name & " (HTML5Assist)", "/GUID=" & p.guid))
+                If node IsNot Nothing Then node.AppendChild(addIntegrationOption(doc, p.name & " (HTML5Assist)", My.MyApplication.LAUNCH_CMD & p.guid))
 
                 doc.Save(fn)
             End If

@@ -110,7 +110,6 @@ Public Class frmRuntimeSettings
     End Sub
 
     Private Sub loadAllDevices()
-        Dim statusDataAccess As New DataAccess
         ' Val turns a non-numeric stored id into 0.
         Dim activeDevice As Device = ModGlobals.dataAccess.getAllDevices(CInt(Val(ModGlobals.dataAccess.getProjectPref(_thisProject.guid, "activeDevice", "0"))))
 
@@ -118,7 +117,7 @@ Public Class frmRuntimeSettings
         Dim selectedIndex As Integer = 0
         ' i mirrors the combo index because items are added in enumeration order. With no id
         ' match, the first entry stays selected.
-        For Each deviceEntry As KeyValuePair(Of Int32, Device) In statusDataAccess.getAllDevices
+        For Each deviceEntry As KeyValuePair(Of Int32, Device) In ModGlobals.dataAccess.getAllDevices
             ' Id 0 is listed without dimensions.
             If deviceEntry.Value.id = 0 Then
                 cboDevices.Items.Add(New aDevice(deviceEntry.Value.id, deviceEntry.Value.desc))

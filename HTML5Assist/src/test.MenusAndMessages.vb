@@ -683,7 +683,7 @@ Partial Public Class test
                     End If
                     loadProjectList(False) ' load through dictionary
                     Dim ap As String = System.IO.Path.Combine(My.Application.Info.DirectoryPath, "HTML5Assist.exe")
-                    System.Diagnostics.Process.Start(ap, "/GUID=" & au(0))
+                    System.Diagnostics.Process.Start(ap, My.MyApplication.LAUNCH_CMD & au(0))
 
                 Case "projectClose".ToLower
 
