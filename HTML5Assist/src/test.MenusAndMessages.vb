@@ -435,7 +435,7 @@ Partial Public Class test
         Dim drawFormat As New System.Drawing.StringFormat()
 
         If (_orientation = orientations.orient_Portrait) Then
-            drawFormat.FormatFlags = CType(0, StringFormatFlags)
+            drawFormat.FormatFlags = 0
         Else
 
             ' Landscape device skins use vertical text. The desktop browser mode keeps horizontal
@@ -445,7 +445,7 @@ Partial Public Class test
                 x = 20.0F
                 y = 20.0F
             Else
-                drawFormat.FormatFlags = CType(0, StringFormatFlags)
+                drawFormat.FormatFlags = 0
             End If
 
         End If
